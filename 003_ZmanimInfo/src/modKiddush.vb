@@ -1949,6 +1949,37 @@ Module modKiddush
         Return Result
     End Function
 
+    ''' <summary>
+    ''' Kiddush Levana may begin three days after the molad of the month.
+    ''' </summary>
+    Public Function Begin_Kiddush_3(ByVal Hyear As Short, ByVal Hmonth As Short, ByVal TP As CSS.PlaceProperties, ByVal TextLanguage As Byte) As CSS.Date_And_Message
+        Return Kiddush_Message(MoladCivilTime(Hyear, Hmonth) + 3, TP, TextLanguage, "תחילת קידוש לבנה (3 ימים)", "Kiddush Levana begins (3 days)")
+    End Function
+
+    ''' <summary>
+    ''' Kiddush Levana may begin seven days after the molad of the month.
+    ''' </summary>
+    Public Function Begin_Kiddush_7(ByVal Hyear As Short, ByVal Hmonth As Short, ByVal TP As CSS.PlaceProperties, ByVal TextLanguage As Byte) As CSS.Date_And_Message
+        Return Kiddush_Message(MoladCivilTime(Hyear, Hmonth) + 7, TP, TextLanguage, "תחילת קידוש לבנה (7 ימים)", "Kiddush Levana begins (7 days)")
+    End Function
+
+    ''' <summary>
+    ''' Kiddush Levana ends half a synodic month (14 days, 18 hours and 22 minutes) after the molad.
+    ''' </summary>
+    Public Function End_Kiddush(ByVal Hyear As Short, ByVal Hmonth As Short, ByVal TP As CSS.PlaceProperties, ByVal TextLanguage As Byte) As CSS.Date_And_Message
+        Return Kiddush_Message(MoladCivilTime(Hyear, Hmonth) + 14 + 18 / 24 + 22 / 1440, TP, TextLanguage, "סוף זמן קידוש לבנה", "End of Kiddush Levana")
+    End Function
+
+    ''' <summary>
+    ''' The civil date of JD in TP's zone and summer time, and the message with that local time.
+    ''' </summary>
+    Private Function Kiddush_Message(ByVal JD As Double, ByVal TP As CSS.PlaceProperties, ByVal TextLanguage As Byte, ByVal HebText As String, ByVal EngText As String) As CSS.Date_And_Message
+        Dim r As CSS.Date_And_Message
+        r.dDate = JdToDate(JD, TP.nTimeZone + TP.nSummer)
+        r.tText = If(TextLanguage = 1, HebText, EngText) & " " & JdToTime(JD, TP.nTimeZone + TP.nSummer)
+        Return r
+    End Function
+
 #End Region
 
 End Module
