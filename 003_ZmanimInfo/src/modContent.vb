@@ -490,4 +490,60 @@ Module modContent
         Return DT
     End Function
 
+    ''' <summary>
+    ''' Lists the zmanim of one civil day: one row per displayed zman row of dtZmanim, column 0 its
+    ''' number, column 1 its name and column 2 its text as DataLineCaption computes it. Parasha adds
+    ''' the week's parasha as a last row. DruidAshkenaz is taken and not used.
+    ''' </summary>
+    Public Function Content_Daily_Times(ByVal MyDate As Date, _
+                                        ByVal dtZmanim As DataTable, _
+                                        ByVal TP As CSS.PlaceProperties, _
+                                        ByVal DruidAshkenaz As Boolean, _
+                                        ByVal Parasha As Boolean, _
+                                        ByVal TextLanguage As Byte, _
+                                        ByVal SelNusach As String) As DataTable
+        Dim DT As New DataTable
+        Dim JD As Double
+        Dim SP As CSS.PlaceProperties
+        Dim dtLocations As DataTable = ConvertTextToDataTable(My.Resources.resGeneralData.WorldPlc)
+        ' Local noon, as in Content_GregorianMonthTable, keeps JD inside the civil date.
+        LDTNJD(JD, TP.nTimeZone, TP.nSummer, MyDate.Year, MyDate.Month, MyDate.Day, 12)
+        If AutoSummer = 2 Then
+            TP.nSummer = AutoSummerTime(JD, TP)
+        Else
+            TP.nSummer = AutoSummer
+        End If
+        Call CalculateZmanim(JD, dtZmanim, TP, dtLocations, -1)
+        With DT
+            .TableName = dtZmanim.TableName & " " & If(TextLanguage = 1, TP.HebName, TP.EngName)
+            .Columns.Add(" ")
+            .Columns.Add(If(TextLanguage = 1, "זמן", "Zman"))
+            .Columns.Add(If(TextLanguage = 1, "שעה", "Time"))
+            For row As Integer = 0 To dtZmanim.Rows.Count - 1
+                With dtZmanim.Rows(row)
+                    If CBool(.Item("ZmanDisplay")) Then
+                        ' The place and its summer time for this row, as DataLineCaption takes them.
+                        If CBool(.Item("SpecialLoaction")) Then
+                            SP = NameToLocationProperties(CStr(.Item("sHebName")), .Item("sRegion").ToString, False, dtLocations)
+                        Else
+                            SP = TP
+                        End If
+                        If AutoSummer = 2 Then
+                            SP.nSummer = AutoSummerTime(UTtimeArr(row), SP)
+                        Else
+                            SP.nSummer = AutoSummer
+                        End If
+                        DT.Rows.Add(Format(DT.Rows.Count + 1, "00"), .Item("ZmanName"), _
+                                    JdToZman(UTtimeArr(row), SP, CStr(.Item("ViewOption")), TextLanguage, SelNusach, .Item("Details").ToString.Contains("Zioni: True")))
+                    End If
+                End With
+            Next row
+            If Parasha Then
+                .Rows.Add(Format(.Rows.Count + 1, "00"), If(TextLanguage = 1, "פרשת השבוע", "Parasha"), _
+                          JdToZman(JD, TP, "Hebrew/Parasha", TextLanguage, SelNusach))
+            End If
+        End With
+        Return DT
+    End Function
+
 End Module
