@@ -868,7 +868,7 @@ Public Module ModHebDate
 
 
                     'Change Maftir for special week
-                    Dim SpecialMaftir As String, new_m As Short
+                    Dim SpecialMaftir As String, new_m As Short = -1
 
                     SpecialMaftir = SpecialHaftaraOrMaftir(MyHebDate, Chool, "מפטיר")
                     If SpecialMaftir <> "" Then new_m = dv.Find(SpecialMaftir)
@@ -958,7 +958,7 @@ Public Module ModHebDate
                                 Parasha_index = 3 : Parasha = "ה׳ דחנוכה"
                             Case "ו׳ דחנוכה", "ו׳ דחנוכה ר״ח"
                                 Parasha_index = 4 : Parasha = "ו׳ דחנוכה"
-                            Case "ז׳ דחנוכה ר״ח"
+                            Case "ז׳ דחנוכה ר״ח", "ז׳ דחנוכה"
                                 ' Four readers when this falls on the first of the month.
                                 If MyHebDate.Day = 1 Then
                                     Parasha_index = 4 : Parasha = "ז׳ דחנוכה ר״ח"
