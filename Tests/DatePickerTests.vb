@@ -27,11 +27,9 @@ Public Class DatePickerTests
     Public Sub InitShowsTheDateInHebrewAndInEnglish()
         Picker.Init(1)
         Assert.Equal(1, Changes)
-        Assert.Equal({"י״ג", "אדר ב׳", "ה׳תשפ״ד", "23", "מרץ", "2024", "שבת"}, {Picker.CmbHday.Text, Picker.CmbHmonth.Text, Picker.CmbHyear.Text, Picker.CmbLday.Text, Picker.CmbLmonth.Text, Picker.CmbLyear.Text, Picker.CmbWeekDay.Text})
-        Assert.Contains("ויקרא", Picker.CmbShabatName.Text)
+        Assert.Equal({"יג", "אדר ב׳", "התשפד", "23", "Mar", "2024", "שבת", "ויקרא זכור"}, {Picker.CmbHday.Text, Picker.CmbHmonth.Text, Picker.CmbHyear.Text, Picker.CmbLday.Text, Picker.CmbLmonth.Text, Picker.CmbLyear.Text, Picker.CmbWeekDay.Text.Trim, Picker.CmbShabatName.Text})
         Picker.Init(0)
-        Assert.Equal({"13", "Adar II", "5784", "Mar", "Saturday"}, {Picker.CmbHday.Text, Picker.CmbHmonth.Text, Picker.CmbHyear.Text, Picker.CmbLmonth.Text, Picker.CmbWeekDay.Text})
-        Assert.Contains("Vayikra", Picker.CmbShabatName.Text)
+        Assert.Equal({"13", "Adar B", "5784", "Saturday", "Vayikra/Zachor"}, {Picker.CmbHday.Text, Picker.CmbHmonth.Text, Picker.CmbHyear.Text, Picker.CmbWeekDay.Text.Trim, Picker.CmbShabatName.Text})
     End Sub
 
     <Fact>

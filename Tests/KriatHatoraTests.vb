@@ -18,7 +18,7 @@ Public Class KriatHatoraTests
 
     Private ReadOnly Property Picker As HebGreDatePicker.HebGreDatePicker
         Get
-            Return CType(Frm.PnlDate.Controls(0), HebGreDatePicker.HebGreDatePicker)
+            Return Frm.PnlDate.Controls.OfType(Of HebGreDatePicker.HebGreDatePicker)().Single()
         End Get
     End Property
 
