@@ -211,9 +211,9 @@ Public Module ModHebDate
         If JdFirstDayOfYear(1) = Nothing Then SetJdFirstDayOfYear()
 
         If JD <= 347998 Or JD > 2529999 Then : JdToHebDate.Day = 1 : JdToHebDate.Month = 1 : JdToHebDate.Year = 1 : JdToHebDate.Hours = 0 : Exit Function : End If
-        ' TimeZone, in hours, is removed before the date is split off, so the day boundary falls
-        ' at local midnight.
-        JD = JD - TimeZone / 24
+        ' TimeZone, in hours, is added before the date is split off, turning UT into local time, so
+        ' the day boundary falls at local midnight.
+        JD = JD + TimeZone / 24
 
         ' Julian days begin at noon. Adding 0.5 moves the boundary to midnight before the hour is
         ' taken.
@@ -599,8 +599,8 @@ Public Module ModHebDate
             'If Chool ( wether only as ask by this way
             Tkufa = TkufatShemuel(Hy, 0) + 59
             Hdate = JdToHebDate(Tkufa, 2)
-            ' After hour 17 the start moves one day later.
-            If Hrs > 17 Then   'If praper time after local sunset
+            ' A tekufa after hour 17 moves the start one day later.
+            If Hdate.Hours > 17 Then   'If praper time after local sunset
                 Tkufa = Tkufa + 1
                 Hdate = JdToHebDate(Tkufa, 2)
             End If
@@ -690,6 +690,8 @@ Public Module ModHebDate
 
         If Not Password_Is_True Then Return "-"
 
+        ' The weekday is taken before the fold, while the month still follows the year's numbering.
+        Dim HD As Short = HebDateToDay(MyHebDate, 0)
         ' Folds leap years to common numbering: Nisan 7, Sivan 9, Av 11.
         If IsLeap(MyHebDate.Year) And MyHebDate.Month > 6 Then MyHebDate.Month -= 1
 
@@ -715,7 +717,6 @@ Public Module ModHebDate
                 If MyHebDate.Day = 6 Then HagNameByDate = "א׳ דשבועות"
                 If MyHebDate.Day = 7 And Chool Then HagNameByDate = "ב׳ דשבועות"
             Case 11
-                Dim HD As Short = HebDateToDay(MyHebDate, 0)
                 ' 9 Av counts unless the computed weekday is 7; 10 Av counts only when it is 1.
                 If MyHebDate.Day = 9 And Not HD = 7 Then HagNameByDate = "צום תשעה באב"
                 If MyHebDate.Day = 10 And HD = 1 Then HagNameByDate = "צום תשעה באב"

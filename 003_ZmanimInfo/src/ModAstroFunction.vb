@@ -568,7 +568,7 @@ L10:
         SunParallax = ArcSine(6378.14 / SunEarthDistance(ET))
         Star.Parallax = -ArcSine(Sine(SunParallax) * Cosine(Star.GeoAltitude))
         Star.Refraction = AtmosphericRefraction(Star.GeoAltitude)
-        If Star.Altitude < -0.85 Then
+        If Star.GeoAltitude < -0.85 Then
             Star.Parallax = 0
             Star.Refraction = 0
         End If

@@ -1182,7 +1182,7 @@ L0:
                         Dim Hyear, Hmonth, Hday As Short
                         Dim Hs As Single
                         NJDTHD(JD, mTimeZone, mSummer, Hyear, Hmonth, Hday, Hs)
-                        If IsLeap(Hyear) = True And Hmonth > 6 Then Hmonth = Hmonth - 1
+                        ' שאילת_גשמים folds leap-year months itself.
                         If שאילת_גשמים(Hyear, Hmonth, Hday, Hs, IsChool(TP)) = True Then
                             ' A nusach outside these lists gets an empty string.
                             Select Case SelNusach
@@ -1303,11 +1303,12 @@ EndFunc:
         'Gets absolute julian day number and returns day of week number
 
         Dim Z As Integer
-        Z = Int(JD - TimeZone / 24)
+        ' Z is the day number of the local date: 0.5 moves the day boundary from noon to midnight
+        ' and TimeZone turns UT into local time.
+        Z = Int(JD + 0.5 + TimeZone / 24)
         ' 1 is Sunday and 7 is Saturday. JD 2451545.0 (1 January 2000 12:00 UT, a Saturday) gives
-        ' 2451540 Mod 7 = 0, which is stored as 7. The Double remainder is converted to Short, so
-        ' any fraction is rounded.
-        JdToDay = (JD - 5) Mod 7
+        ' 2451540 Mod 7 = 0, which is stored as 7.
+        JdToDay = (Z - 5) Mod 7
         If JdToDay = 0 Then JdToDay = 7
     End Function
 

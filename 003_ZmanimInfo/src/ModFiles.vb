@@ -142,7 +142,8 @@ Public Module ModFiles
                 For W = 0 To DT.Columns.Count - 1
                     Dim readystr As String = DT.Rows(t).Item(W).ToString
                     readystr = readystr.Replace(vbCrLf, "$$")
-                    If readystr = "" Then readystr = ""
+                    ' An empty string is written as "^^"; DBNull stays an empty field.
+                    If readystr = "" And TypeOf DT.Rows(t).Item(W) Is String Then readystr = "^^"
                     Sep = Sep & readystr
                     If W < (DT.Columns.Count - 1) Then
                         Sep = Sep & vbTab
@@ -260,11 +261,11 @@ L0:
         Dim WriterU As System.IO.StreamWriter
         Do
             Try
-                ' Create truncates an existing file. WriteLine adds a final CRLF, which the table
-                ' readers skip as a short line when there are two or more columns.
+                ' Create truncates an existing file. A final CRLF is added (on every platform), which
+                ' the table readers skip as a short line when there are two or more columns.
                 StreamU = New System.IO.FileStream(FileName, System.IO.FileMode.Create, System.IO.FileAccess.Write)
                 WriterU = New System.IO.StreamWriter(StreamU)
-                WriterU.WriteLine(Str)
+                WriterU.Write(Str & vbCrLf)
                 WriterU.Close()
                 WriterU = Nothing
                 StreamU = Nothing
