@@ -77,9 +77,9 @@ Public Class FrmKriaa
         Dim CurDate As Date = GateToZmanim.JulDayToDate(hgd.SelJd, 2)
 
         Dim bytecode As Short
-        ' Formatting is done on a detached RichTextBox, and its Rtf is then copied into
-        ' RichTextBox1 in one assignment.
-        Dim RichText As New RichTextBox
+        ' Formatting is done in RichTextBox1 itself: Mono's RTF writer turns Hebrew letters into
+        ' broken escapes, so an Rtf copy from a detached box would spoil the text.
+        Dim RichText As RichTextBox = RichTextBox1
 
         With RichText
 
@@ -197,7 +197,6 @@ Public Class FrmKriaa
             End Try
         Loop
         With RichTextBox1
-            .Rtf = RichText.Rtf
             .Margin = New Padding(5)
 
         End With
