@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class Gate
     ''' <summary>
-    ''' Keeps the user's name; it unlocks nothing.
+    ''' Takes the user's name; it unlocks nothing.
     ''' </summary>
     Public Sub New(ByVal UserName As String)
     End Sub
