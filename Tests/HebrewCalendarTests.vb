@@ -14,6 +14,8 @@ Public Class HebrewCalendarTests
         Dim y, m, dd As Short, h As Single
         NJDTHD(HebDateToJd(HebrewDate(5784, 8, 15, 12), 0), 0, 0, y, m, dd, h)
         Assert.Equal({5784S, 8S, 15S}, {y, m, dd})
+        ' A civil date at midnight is its own Hebrew day, not the day before.
+        Assert.Equal("ו׳ טבת תשפ״ז", DateToHebDateStr(#12/16/2026#, 1))
     End Sub
 
     <Fact>

@@ -463,9 +463,9 @@ Public Module ModHebDate
         Dim TempStr As String
         Dim BackHebDate As CSS.Hebrew_Date
 
-        ' Only the rounded whole Julian day is converted, so the hour part of MyDate does not
-        ' reach the result.
-        BackHebDate = JdToHebDate(CInt(DateToJD(MyDate, 0)), 0)
+        ' Only the Julian day of the civil date's own noon is converted, so the hour part of
+        ' MyDate does not reach the result.
+        BackHebDate = JdToHebDate(Int(DateToJD(MyDate, 0) + 0.5), 0)
 
         Select Case Language
             Case 1
