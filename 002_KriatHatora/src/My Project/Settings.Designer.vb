@@ -69,7 +69,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("990, 760")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("1160, 760")>  _
         Public Property MySize() As Global.System.Drawing.Size
             Get
                 Return CType(Me("MySize"),Global.System.Drawing.Size)
