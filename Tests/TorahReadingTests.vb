@@ -26,6 +26,18 @@ Public Class TorahReadingTests
 
     <Fact>
     Public Sub ShabbatShowsSevenReadersMaftirHaftaraAndTheColouredText()
+        ' Vayechi 5787, the first reading in the shown window: its headings are red up to the
+        ' first missing one, and its first verse reference is blue.
+        Reading(#1/2/2027#)
+        With Frm.RichTextBox1
+            For Each Heading As String In {"ר א ש ו ן", "ש נ י", "ש ל י ש י", "ר ב י ע י", "ח מ י ש י", "ש י ש י", "ש ב י ע י", "מ פ ט י ר", "ה פ ט ר ה"}
+                If .Text.IndexOf(Heading) < 0 Then Exit For
+                .Select(.Text.IndexOf(Heading), Heading.Length)
+                Assert.Equal(Color.Red, .SelectionColor)
+            Next
+            .Select(.Text.IndexOf("("), .Text.IndexOf(")") - .Text.IndexOf("(") + 1)
+            Assert.Equal(Color.Blue, .SelectionColor)
+        End With
         ' Shabbat Zachor, Vayikra 5784.
         Dim Rows() As String = Reading(#3/23/2024#)
         Assert.Equal(9, Rows.Length)
@@ -35,11 +47,7 @@ Public Class TorahReadingTests
         Assert.StartsWith("הפטרה פרשת זכור|שמואל א׳ טו,ב-לד", Rows(8))
         With Frm.RichTextBox1
             Assert.StartsWith("קריאת התורה ביום שבת", .Text)
-            .Select(.Text.IndexOf("ש ב י ע י"), 1)
-            Assert.Equal(Color.Red, .SelectionColor)
-            .Select(.Text.IndexOf("(ה,כו)"), 6)
-            Assert.Equal(Color.Blue, .SelectionColor)
-            Assert.Contains("מ פ ט י ר   " & vbCrLf & "(כה,יז)  (כה,יח)  (כה,יט)", .Text)
+            Assert.Contains("מ פ ט י ר   " & vbLf & "(כה,יז)  (כה,יח)  (כה,יט)", .Text)
         End With
     End Sub
 

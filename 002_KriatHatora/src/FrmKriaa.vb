@@ -134,7 +134,9 @@ Public Class FrmKriaa
             Case Else
                 DayString = "אין"
         End Select
-        RichText.Text = Keriah_Text(HebDate, Chool, 0, Eng, Mukafin, DayString)
+        ' Single-character line ends, as a RichTextBox keeps them, so that the positions found in
+        ' Text below are the ones that Select takes under Mono too.
+        RichText.Text = Keriah_Text(HebDate, Chool, 0, Eng, Mukafin, DayString).Replace(vbCrLf, vbLf)
         If (RichText.Text.Trim = "") Then
             RichTextBox1.Text = ""
             Exit Sub
@@ -166,11 +168,12 @@ Public Class FrmKriaa
                 Case 8
                     FindSTR = "ה פ ט ר ה"
             End Select
-            ' InStr is 1-based and returns 0 when the text is absent. Subtracting 2 turns a hit
-            ' into a 0-based index one character before the heading, and anything below 0 means
-            ' "not found". The loop stops at the first missing heading, so later headings stay
-            ' uncoloured.
-            FoundAt = InStr(RichText.Text, FindSTR) - 2
+            ' InStr is 1-based and returns 0 when the text is absent. Subtracting 1 turns a hit
+            ' into the 0-based index of the heading, and anything below 0 means "not found". The
+            ' selection starts on the heading itself: one starting on the line end before it makes
+            ' Mono throw and leave the heading uncoloured. The loop stops at the first missing
+            ' heading, so later headings stay uncoloured.
+            FoundAt = InStr(RichText.Text, FindSTR) - 1
             If FoundAt < 0 Then Exit For
             RichText.Select(FoundAt, 10)
             RichText.SelectionColor = Color.Red
