@@ -463,9 +463,9 @@ Public Module ModHebDate
         Dim TempStr As String
         Dim BackHebDate As CSS.Hebrew_Date
 
-        ' Only the Julian day of the civil date's own noon is converted, so the hour part of
-        ' MyDate does not reach the result.
-        BackHebDate = JdToHebDate(Int(DateToJD(MyDate, 0) + 0.5), 0)
+        ' The civil date's own day is converted whatever its hour; only Day, Month and Year are
+        ' read from the result.
+        BackHebDate = DateToHebrew_Date(MyDate, 0)
 
         Select Case Language
             Case 1
