@@ -48,6 +48,30 @@ Public Class DatePickerTests
         Assert.Equal(6, Changes)
     End Sub
 
+    ''' <summary>Types Text in a year combo and presses Enter there.</summary>
+    Private Shared Sub PressEnter(ByVal Box As ComboBox, ByVal Text As String)
+        Box.Text = Text
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Box, {New KeyEventArgs(Keys.Return)})
+    End Sub
+
+    <Fact>
+    Public Sub YearsTypedWithEnterOrPickedPastTheLastYear()
+        Picker.Init(0)
+        PressEnter(Picker.CmbHyear, "abc")
+        PressEnter(Picker.CmbLyear, "99999")
+        Assert.Equal(Noon(#3/23/2024#), Picker.SelJd, 6)
+        Picker.Init(1)
+        ' The list's own text of 5788, without its geresh.
+        PressEnter(Picker.CmbHyear, "התשפח")
+        Assert.Equal(5788, Picker.Hyear)
+        ' Later years clamp to the last day the year table converts, a Thursday; the combos keep
+        ' working.
+        Picker.CmbHyear.SelectedIndex = 5990 - 5600
+        Assert.Equal(2529999, Picker.SelJd, 6)
+        Picker.CmbWeekDay.SelectedIndex = 1
+        Assert.Equal(2529995, Picker.SelJd, 6)
+    End Sub
+
     <Fact>
     Public Sub TodayButtonBringsToday()
         Picker.Init(1)

@@ -77,10 +77,10 @@ Public Class HebGreDatePicker
         ' is cleared just before Date_Changed is raised.
         NoEvents = True
 
-        ' Clamps to the supported JD range and beeps when clamped; JD is ByRef, so the caller's
-        ' value is clamped too.
-        If JD > 2530000 Then
-            JD = 2530000 : Beep()
+        ' Clamps to the range JdToHebDate converts and beeps when clamped; JD is ByRef, so the
+        ' caller's value is clamped too.
+        If JD > 2529999 Then
+            JD = 2529999 : Beep()
         End If
         If JD < 347998 Then
             JD = 347998
@@ -95,9 +95,10 @@ Public Class HebGreDatePicker
         NJDTHD(JD, TP.nTimeZone, TP.nSummer, Hyear, Hmonth, Hday, Hrs)
 
         ' The year combo starts at ListHyearFirstYear, so an earlier year would need a negative
-        ' index.
+        ' index; the combos keep reacting, so another date can be picked.
         If Hyear < ListHyearFirstYear Then
             MsgBox("השנה העברית קטנה מדי Hyear =" + Hyear.ToString)
+            NoEvents = False
             Exit Sub
         End If
 
@@ -108,8 +109,11 @@ Public Class HebGreDatePicker
 
         Me.CmbWeekDay.SelectedIndex = JdToDay(JD, TP.nTimeZone + TP.nSummer)
 
-        ' Adds the 30th day when the list was built for a 29-day month.
-        If Me.CmbHday.Items.Count - 1 < Hday - 1 Then Me.CmbHday.Items.Add(Gim(Hday))
+        ' Adds the 30th day, written as the list writes it, when the list was built for a 29-day
+        ' month.
+        If Me.CmbHday.Items.Count - 1 < Hday - 1 Then
+            If InterfaceLanguage = 1 Then Me.CmbHday.Items.Add("ל") Else Me.CmbHday.Items.Add("30")
+        End If
         Me.CmbHday.SelectedIndex = Hday - 1
         If InterfaceLanguage = 1 Then
             ' Month items are built with the Hebrew geresh in place of the apostrophe, so the text
@@ -484,8 +488,8 @@ Public Class HebGreDatePicker
             ' Puts gershayim before the last letter when at least two letters follow the thousands
             ' geresh.
             If Len(Str1) - Zeramat >= 2 Then Str1 = Strings.Left(Str1, Len(Str1) - 1) + "״" + Strings.Right(Str1, 1)
-            ' A single letter gets a geresh.
-            If Len(Str1) = 1 Then Str1 = Str1 + "׳"
+            ' A single letter, alone or after the thousands geresh, gets a geresh.
+            If Len(Str1) - Zeramat = 1 Then Str1 = Str1 + "׳"
             GimM = Str1
             If (MinHaEleph = -1) Then GimM = GimM + "-"
         End If
@@ -991,12 +995,13 @@ line240:
     End Function
 
     Public Function ArcGim(ByVal GimStr As String) As Short
-        ' Expects the thousands letter followed by a geresh; otherwise it shows a message and
-        ' returns 0.
-        If GimStr.Substring(1, 1) <> "׳" Then
+        ' Expects the thousands letter followed by a geresh, which the year lists leave out and
+        ' which is then put back; shorter text shows a message and returns 0.
+        If GimStr.Length < 2 Then
             MsgBox("ArcGim לא חושב")
             Exit Function
         End If
+        If GimStr.Substring(1, 1) <> "׳" Then GimStr = GimStr.Insert(1, "׳")
         Dim Parts() As String
         Parts = Split(GimStr, "׳")
         ' The gershayim mark counts as 0. Example: ה׳תשפ״ד gives 5000+400+300+80+4 = 5784.
@@ -1009,11 +1014,16 @@ line240:
 
     Private Sub CmbHyear_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CmbHyear.KeyDown
         If e.KeyCode <> Keys.Return Then Exit Sub
+        Dim TypedYear As Short
         If InterfaceLanguage = 1 Then
-            Hyear = ArcGim(Me.CmbHyear.Text)
+            TypedYear = ArcGim(Me.CmbHyear.Text)
         Else
-            Hyear = Me.CmbHyear.Text
+            Short.TryParse(Me.CmbHyear.Text, TypedYear)
         End If
+        ' Text that names no year of the year table (letters, a number too large) leaves the
+        ' date as it is.
+        If TypedYear < 1 Or TypedYear > UBound(JdFirstDayOfYear) Then Exit Sub
+        Hyear = TypedYear
         ChangeHyear()
         HDTNJD(SelJd, 0, 0, Hyear, Hmonth, Hday, 12)
         aaRefresh(SelJd)
@@ -1108,7 +1118,11 @@ line240:
     End Sub
     Private Sub CmbLyear_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CmbLyear.KeyDown
         If e.KeyCode <> Keys.Return Then Exit Sub
-        Lyear = Me.CmbLyear.Text
+        Dim TypedYear As Short
+        ' Text that is not a number in a year's range (letters, a number too large) leaves the
+        ' date as it is.
+        If Not Short.TryParse(Me.CmbLyear.Text, TypedYear) Then Exit Sub
+        Lyear = TypedYear
         LDTNJD(SelJd, 0, 0, Lyear, Lmonth, Lday, 12)
         aaRefresh(SelJd)
     End Sub
