@@ -171,10 +171,10 @@ Public Class FrmKriaa
             ' InStr is 1-based and returns 0 when the text is absent. Subtracting 1 turns a hit
             ' into the 0-based index of the heading, and anything below 0 means "not found". The
             ' selection starts on the heading itself: one starting on the line end before it makes
-            ' Mono throw and leave the heading uncoloured. The loop stops at the first missing
-            ' heading, so later headings stay uncoloured.
+            ' Mono throw and leave the heading uncoloured. A missing heading is skipped, so the
+            ' maftir and haftara of a day with fewer readers are coloured too.
             FoundAt = InStr(RichText.Text, FindSTR) - 1
-            If FoundAt < 0 Then Exit For
+            If FoundAt < 0 Then Continue For
             RichText.Select(FoundAt, 10)
             RichText.SelectionColor = Color.Red
         Next
@@ -348,7 +348,7 @@ Public Class FrmKriaa
                 Dim tmpstr2 As String = strseg2(j)
 
                 If tmpstr2 <> "" Then
-                    While tmpstr2(0) = " "
+                    While tmpstr2 <> "" AndAlso tmpstr2(0) = " "
                         tmpstr2 = tmpstr2.Substring(1)
                     End While
                 End If
@@ -562,7 +562,7 @@ Public Class FrmKriaa
                 .Font = New System.Drawing.Font(.Font.Name, CInt(.Font.Size * 1.2), System.Drawing.FontStyle.Regular)
                 UpdateScreen()
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End With
     End Sub
@@ -577,7 +577,7 @@ Public Class FrmKriaa
                 .Font = New System.Drawing.Font(.Font.Name, CInt(.Font.Size / 1.2), System.Drawing.FontStyle.Regular)
                 UpdateScreen()
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End With
     End Sub
