@@ -86,4 +86,26 @@ Public Class GateTests
         Assert.Equal("20/MAR/2024", Times.Rows(5).Item(2))
         Assert.Equal("רביעי", Times.Rows(0).Item(2))
     End Sub
+
+    <Fact>
+    Public Sub MonthTableHasTheDayColumnAndOneColumnPerZman()
+        Dim g As New Gate("test")
+        Dim Month As DataTable = modContent.Content_GregorianMonthTable(ModCivilDate.DateToJD(#3/20/2024 12:00:00 PM#, 0), Jerusalem, 1, g.ZmanimTable("כותל"), g.GetdtLocations())
+        Dim Day As DataTable = g.Content_Daily_Times(#3/31/2024#, g.ZmanimTable("כותל"), Jerusalem, False, False, 1, "אשכנז")
+        Assert.Equal(Day.Rows.Count + 1, Month.Columns.Count)
+        ' 31 March, a Sunday: the day, then each zman as the daily list shows it.
+        Assert.Equal({"31"}.Concat(Day.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(2)))), Month.Rows(30).ItemArray.Select(Function(c) CStr(c)))
+    End Sub
+
+    <Fact>
+    Public Sub MoladYearAndSunTablesFillTheirRows()
+        Dim JD As Double = ModCivilDate.DateToJD(#3/20/2024 12:00:00 PM#, 0)
+        Dim Moladot As DataTable = modContent.Content_Moladot(JD, Jerusalem, 1)
+        ' The molad of Adar II 5784: Sunday 10:13 and 6 chalakim.
+        Assert.Equal({"7", "אדר ב'", "יום", "ראשון", "10", "13", "6"}, Moladot.Rows(6).ItemArray.Select(Function(c) CStr(c)))
+        Assert.Equal(13, Moladot.Rows.Count)
+        Assert.Equal(" מספר ימיה -  383 ", modContent.Content_YearData(JD, Jerusalem).Rows(4).Item(0))
+        Dim Sun As DataTable = modContent.Content_Astronomy(JD, Jerusalem)
+        Assert.Equal({"12", " Sun Altitude"}, {CStr(Sun.Rows(12).Item(0)), CStr(Sun.Rows(12).Item(1))})
+    End Sub
 End Class

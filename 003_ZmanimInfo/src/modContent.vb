@@ -19,9 +19,8 @@ Module modContent
     Private P As String = "٠١٢٣٤٥٦٧٨٩"
 
     ''' <summary>
-    ''' Adds one column per displayed zman, then names them in the same order. Naming starts at
-    ''' index 1, which leaves column 0 for the day of the month. DataLineCaption fills cells in this
-    ''' same order.
+    ''' Adds column 0 for the day of the month and one column per displayed zman, then names the
+    ''' zman columns in the same order from index 1. DataLineCaption fills cells in this same order.
     ''' </summary>
     Private Sub SetColumnsTable(ByRef DT As DataTable, ByVal dtZmanim As DataTable)
         Dim iTimeDisplay As Int16 = 0
@@ -30,6 +29,7 @@ Module modContent
         Dim ZmanSignal1, ZmanSignal2, ZmanSignal3 As String
         Dim ColName As String
         With DT
+            .Columns.Add()
             If dtZmanim.Rows.Count = 0 Then Exit Sub
             For row = 0 To dtZmanim.Rows.Count - 1
                 If dtZmanim.Rows(row).Item("ZmanDisplay") Then
@@ -52,7 +52,7 @@ Module modContent
                     ZmanSignal2 = ZmanSignal2.Replace("'", "׳")
                     ZmanSignal3 = ZmanSignal3.Replace("'", "׳")
                     ColName = Trim(ZmanSignal1) & vbCrLf & Trim(ZmanSignal2) & vbCrLf & Trim(ZmanSignal3)
-                    .Columns(col).Name = ColName
+                    .Columns(col).ColumnName = ColName
                 End If
             Next row
         End With
@@ -94,7 +94,7 @@ Module modContent
                 .TableName = DT_Onah.TableName & "ע""פ לוח " & dtZmanim.TableName & " ל" & TP.HebName & " לפי "
             End If
             SetColumnsTable(DT_Onah, dtZmanim)
-            .Rows.Add(30)
+            For iDay = 0 To 30 : .Rows.Add() : Next iDay
             If TextLanguage = 1 Or TextLanguage = 5 Then
                 .Columns(0).ColumnName = "יום" & vbCrLf & "בחודש" & vbCrLf
             Else
@@ -106,7 +106,7 @@ Module modContent
             daysInMonth = MonthDays(Year, Month)
 
             For iDay = 1 To daysInMonth
-                .Rows(iDay - 1).Item(0).Value = iDay
+                .Rows(iDay - 1).Item(0) = iDay
             Next iDay
             For jDay = 1 To daysInMonth
                 ' Each day is taken at local noon, which keeps the time-zone shift from moving JD
@@ -180,7 +180,7 @@ Module modContent
                     ' The Zioni option is read only from the text "Zioni: True" inside Details.
                     Dim ZioniChumas As Boolean = Details.Contains("Zioni: True")
                     s = JdToZman(UTtimeArr(row), TP, CStr(.Item("ViewOption")), TextLanguage, SelNusach, ZioniChumas)
-                    DT.Rows(LineNum - 1).Item(ZmanColNumber).Value = s
+                    DT.Rows(LineNum - 1).Item(ZmanColNumber) = s
                 End If
             End With
         Next row
@@ -246,7 +246,7 @@ Module modContent
                 .Columns.Add(" דקות")
                 .Columns.Add(" חלקים")
             End If
-            .Rows.Add(12)
+            For k = 0 To 12 : .Rows.Add() : Next k
             t = 12
             If IsLeap(Year) Then
                 t = 13
@@ -291,13 +291,13 @@ Module modContent
                 If tDay = "מנחם אב" Then tDay = "אב"
 
 
-                .Rows(k - 1).Item(0).Value = k
-                .Rows(k - 1).Item(1).Value = tDay
-                .Rows(k - 1).Item(2).Value = Period
-                .Rows(k - 1).Item(3).Value = WeekDayNameLang(Int(dDay), TextLanguage)
-                .Rows(k - 1).Item(4).Value = iTime3
-                .Rows(k - 1).Item(5).Value = iTime1
-                .Rows(k - 1).Item(6).Value = iTime2
+                .Rows(k - 1).Item(0) = k
+                .Rows(k - 1).Item(1) = tDay
+                .Rows(k - 1).Item(2) = Period
+                .Rows(k - 1).Item(3) = WeekDayNameLang(Int(dDay), TextLanguage)
+                .Rows(k - 1).Item(4) = iTime3
+                .Rows(k - 1).Item(5) = iTime1
+                .Rows(k - 1).Item(6) = iTime2
 
             Next k
 
@@ -368,20 +368,20 @@ Module modContent
             Dim s As Int16
             .TableName = "  "
             .Columns.Add("תכונות השנה")
-            .Rows.Add(10)
+            For s = 0 To 10 : .Rows.Add() : Next s
             s = .Columns.Count
-            .Rows(0).Item(0).Value = " שנת " & Gim(Year) & " " & SignYear(Year) & " "
-            .Rows(1).Item(0).Value = " " & Year & " שנים מבריאת העולם "
-            .Rows(2).Item(0).Value = " " & TorahSignal & " "
-            .Rows(3).Item(0).Value = " סימנה - " & HebYear & " "
+            .Rows(0).Item(0) = " שנת " & Gim(Year) & " " & SignYear(Year) & " "
+            .Rows(1).Item(0) = " " & Year & " שנים מבריאת העולם "
+            .Rows(2).Item(0) = " " & TorahSignal & " "
+            .Rows(3).Item(0) = " סימנה - " & HebYear & " "
             ' The count is inclusive, so both the first and the last day are counted.
-            .Rows(4).Item(0).Value = " מספר ימיה - " & Str(dDay - JD + 1) & " "
-            .Rows(5).Item(0).Value = " השנה " & ShmitaSignal & " "
-            .Rows(6).Item(0).Value = " השנה ה-" & Str(WeekInYear) & Replace(" במחזור כ^ח שנים", "^", Chr(34))
-            .Rows(7).Item(0).Value = " מספר שבתותיה -" & Str(Shabatot_Year)
-            .Rows(8).Item(0).Value = " שנים מהחורבן הראשון -" & Gim(Year - 3339)
-            .Rows(9).Item(0).Value = " שנים מהחורבן השני -" & Gim(Year - 3829)
-            .Rows(10).Item(0).Value = " מנין השטרות -" & Gim(Year - 3449)
+            .Rows(4).Item(0) = " מספר ימיה - " & Str(dDay - JD + 1) & " "
+            .Rows(5).Item(0) = " השנה " & ShmitaSignal & " "
+            .Rows(6).Item(0) = " השנה ה-" & Str(WeekInYear) & Replace(" במחזור כ^ח שנים", "^", Chr(34))
+            .Rows(7).Item(0) = " מספר שבתותיה -" & Str(Shabatot_Year)
+            .Rows(8).Item(0) = " שנים מהחורבן הראשון -" & Gim(Year - 3339)
+            .Rows(9).Item(0) = " שנים מהחורבן השני -" & Gim(Year - 3829)
+            .Rows(10).Item(0) = " מנין השטרות -" & Gim(Year - 3449)
 
         End With
         Return DT
@@ -419,7 +419,7 @@ Module modContent
             .Columns.Add("Astronomical Details")
             .Columns.Add("Numbers")
             .Columns.Add("נתונים אסטרונומיים")
-            .Rows.Add(12)
+            For clock = 0 To 12 : .Rows.Add() : Next clock
             ' DeltaT is in seconds, so dividing by 86400 turns it into a fraction of a day. Only
             ' the sun's longitude uses this ephemeris day; obliquity and sidereal time use JD.
             EphJd = (JD + DeltaT(JD) / 86400)
@@ -444,47 +444,47 @@ Module modContent
             ' closing loop.
             ft = 1
             Shaa = 0
-            .Rows(0 + Shaa).Item(0 + ft).Value = Ldate(JD, TP.nTimeZone, TP.nSummer, "")
-            .Rows(0 + Shaa).Item(1 + ft).Value = JdToZman(JD, TP, 0, 0, "אשכנז", False) & " "
-            .Rows(0 + Shaa).Item(2 + ft).Value = Gim(CShort(Day)) & " " & HebMonthName(CShort(Year), CShort(Month)) & " " & Gim(CShort(Year)) & " "
-            .Rows(1 + Shaa).Item(0 + ft).Value = " Time Difference"
-            .Rows(1 + Shaa).Item(1 + ft).Value = CStr(TP.nTimeZone) & " Hours "
-            .Rows(1 + Shaa).Item(2 + ft).Value = " הפרש מגריניץ "
-            .Rows(2 + Shaa).Item(0 + ft).Value = " Longitude Degree"
-            .Rows(2 + Shaa).Item(1 + ft).Value = Format(TP.nLongitude, "####.###") & " "
-            .Rows(2 + Shaa).Item(2 + ft).Value = " מעלת האורך "
-            .Rows(3 + Shaa).Item(0 + ft).Value = " Latitude Degree"
-            .Rows(3 + Shaa).Item(1 + ft).Value = Format(TP.nLatitude, "####.###") & " "
-            .Rows(3 + Shaa).Item(2 + ft).Value = " מעלת הרוחב "
-            .Rows(4 + Shaa).Item(0 + ft).Value = " Julian Day"
-            .Rows(4 + Shaa).Item(1 + ft).Value = Format(JD, "#########.###") & " "
-            .Rows(4 + Shaa).Item(2 + ft).Value = " יום יוליאני "
-            .Rows(5 + Shaa).Item(0 + ft).Value = " Delta T"
-            .Rows(5 + Shaa).Item(1 + ft).Value = CStr(CLng(DeltaT(JD))) & " Seconds "
-            .Rows(5 + Shaa).Item(2 + ft).Value = " Delta T"
-            .Rows(6 + Shaa).Item(0 + ft).Value = " Ephemeris Julian Day"
-            .Rows(6 + Shaa).Item(1 + ft).Value = Format(JD + DeltaT(JD) / 86400, "#########.###") & " "
-            .Rows(6 + Shaa).Item(2 + ft).Value = "יום יוליאני אפימרי"
-            .Rows(7 + Shaa).Item(0 + ft).Value = " Apparent Sun Longitude"
-            .Rows(7 + Shaa).Item(1 + ft).Value = Format(SunLon, "###.###") & " "
-            .Rows(7 + Shaa).Item(2 + ft).Value = " אורך השמש "
-            .Rows(8 + Shaa).Item(0 + ft).Value = " Appar. Right Ascension"
-            .Rows(8 + Shaa).Item(1 + ft).Value = Format(SunRa, "###.###") & " "
-            .Rows(8 + Shaa).Item(2 + ft).Value = " עלייה ישרה "
-            .Rows(9 + Shaa).Item(0 + ft).Value = " Appar. Declination0"
-            .Rows(9 + Shaa).Item(1 + ft).Value = Format(SunDec, "###.###") & " "
-            .Rows(9 + Shaa).Item(2 + ft).Value = " נטייה "
-            .Rows(10 + Shaa).Item(0 + ft).Value = " Hours Angle"
-            .Rows(10 + Shaa).Item(1 + ft).Value = Format(SunHa, "###.###") & " "
-            .Rows(10 + Shaa).Item(2 + ft).Value = " זווית השעה "
-            .Rows(11 + Shaa).Item(0 + ft).Value = " Sun Azimuth"
-            .Rows(11 + Shaa).Item(1 + ft).Value = Format(SunAz, "###.###") & " "
-            .Rows(11 + Shaa).Item(2 + ft).Value = " אזימוט "
-            .Rows(12 + Shaa).Item(0 + ft).Value = " Sun Altitude"
-            .Rows(12 + Shaa).Item(1 + ft).Value = Format(SunAlt, "###.###") & " "
-            .Rows(12 + Shaa).Item(2 + ft).Value = " רום השמש "
+            .Rows(0 + Shaa).Item(0 + ft) = Ldate(JD, TP.nTimeZone, TP.nSummer, "")
+            .Rows(0 + Shaa).Item(1 + ft) = JdToZman(JD, TP, 0, 0, "אשכנז", False) & " "
+            .Rows(0 + Shaa).Item(2 + ft) = Gim(CShort(Day)) & " " & HebMonthName(CShort(Year), CShort(Month)) & " " & Gim(CShort(Year)) & " "
+            .Rows(1 + Shaa).Item(0 + ft) = " Time Difference"
+            .Rows(1 + Shaa).Item(1 + ft) = CStr(TP.nTimeZone) & " Hours "
+            .Rows(1 + Shaa).Item(2 + ft) = " הפרש מגריניץ "
+            .Rows(2 + Shaa).Item(0 + ft) = " Longitude Degree"
+            .Rows(2 + Shaa).Item(1 + ft) = Format(TP.nLongitude, "####.###") & " "
+            .Rows(2 + Shaa).Item(2 + ft) = " מעלת האורך "
+            .Rows(3 + Shaa).Item(0 + ft) = " Latitude Degree"
+            .Rows(3 + Shaa).Item(1 + ft) = Format(TP.nLatitude, "####.###") & " "
+            .Rows(3 + Shaa).Item(2 + ft) = " מעלת הרוחב "
+            .Rows(4 + Shaa).Item(0 + ft) = " Julian Day"
+            .Rows(4 + Shaa).Item(1 + ft) = Format(JD, "#########.###") & " "
+            .Rows(4 + Shaa).Item(2 + ft) = " יום יוליאני "
+            .Rows(5 + Shaa).Item(0 + ft) = " Delta T"
+            .Rows(5 + Shaa).Item(1 + ft) = CStr(CLng(DeltaT(JD))) & " Seconds "
+            .Rows(5 + Shaa).Item(2 + ft) = " Delta T"
+            .Rows(6 + Shaa).Item(0 + ft) = " Ephemeris Julian Day"
+            .Rows(6 + Shaa).Item(1 + ft) = Format(JD + DeltaT(JD) / 86400, "#########.###") & " "
+            .Rows(6 + Shaa).Item(2 + ft) = "יום יוליאני אפימרי"
+            .Rows(7 + Shaa).Item(0 + ft) = " Apparent Sun Longitude"
+            .Rows(7 + Shaa).Item(1 + ft) = Format(SunLon, "###.###") & " "
+            .Rows(7 + Shaa).Item(2 + ft) = " אורך השמש "
+            .Rows(8 + Shaa).Item(0 + ft) = " Appar. Right Ascension"
+            .Rows(8 + Shaa).Item(1 + ft) = Format(SunRa, "###.###") & " "
+            .Rows(8 + Shaa).Item(2 + ft) = " עלייה ישרה "
+            .Rows(9 + Shaa).Item(0 + ft) = " Appar. Declination0"
+            .Rows(9 + Shaa).Item(1 + ft) = Format(SunDec, "###.###") & " "
+            .Rows(9 + Shaa).Item(2 + ft) = " נטייה "
+            .Rows(10 + Shaa).Item(0 + ft) = " Hours Angle"
+            .Rows(10 + Shaa).Item(1 + ft) = Format(SunHa, "###.###") & " "
+            .Rows(10 + Shaa).Item(2 + ft) = " זווית השעה "
+            .Rows(11 + Shaa).Item(0 + ft) = " Sun Azimuth"
+            .Rows(11 + Shaa).Item(1 + ft) = Format(SunAz, "###.###") & " "
+            .Rows(11 + Shaa).Item(2 + ft) = " אזימוט "
+            .Rows(12 + Shaa).Item(0 + ft) = " Sun Altitude"
+            .Rows(12 + Shaa).Item(1 + ft) = Format(SunAlt, "###.###") & " "
+            .Rows(12 + Shaa).Item(2 + ft) = " רום השמש "
             For clock = 0 To 12
-                .Rows(clock).Item(0).Value = Format(clock, "00")
+                .Rows(clock).Item(0) = Format(clock, "00")
             Next clock
         End With
         Return DT
