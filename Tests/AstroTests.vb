@@ -20,14 +20,25 @@ Public Class AstroTests
 
     <Fact>
     Public Sub TheMidnightSunNeverSets()
-        ' At 80° north on 21 June the sun stays up: rising and setting are no times (1E+50 or more,
-        ' which JdToZman shows as "-"), and the transit is still found.
+        ' At 80° north on 21 June the sun stays up: rising and setting are the no-event marker
+        ' 1E+89 (JdToZman shows "-"), and the transit is still found.
         Dim north As CSS.PlaceProperties = PlaceDataByNumber(17)
         north.nLatitude = 80
         Dim rise, transit, setting As Double
         RisingTransitSetting(DateToJD(#6/21/2024 12:00:00 PM#, 0), north, setting, rise, transit, "Sun", -0.833)
-        Assert.True(Math.Abs(rise) >= 1.0E+50 And Math.Abs(setting) >= 1.0E+50)
+        Assert.Equal({1.0E+89, 1.0E+89}, {rise, setting})
         Near(#6/21/2024 12:02:13 PM#, transit, 60)
+    End Sub
+
+    <Fact>
+    Public Sub VisibleSunsetAddsTheSecondsOfTheSunsetAzimuth()
+        ' 60 seconds for every half degree of the western sky, none for the east.
+        Dim place As CSS.PlaceProperties = Jerusalem
+        place.Seconds_addition_to_Sunset = String.Join(" ", Enumerable.Range(360, 360).Select(Function(a) (a / 2).ToString & "=60"))
+        Dim JD As Double = DateToJD(#3/20/2024 12:00:00 PM#, 2)
+        Dim rise, transit, setting As Double
+        RisingTransitSetting(JD, place, setting, rise, transit, "Sun", -0.783)
+        Assert.Equal(60, (ModCalculateZmanim.Real_Sunrise_or_sunset(place, JD, Av_Sunset) - setting) * 86400, 3)
     End Sub
 
     <Fact>

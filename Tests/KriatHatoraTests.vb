@@ -88,6 +88,15 @@ Public Class GateTests
     End Sub
 
     <Fact>
+    Public Sub BaseTimeTextKeepsEveryFieldItWrites()
+        Dim Dawn As CSS.BaseTime = ModCalculateZmanim.DefaultBaseTime(False)
+        Dawn.Type = Av_Dawn_Fixed_Minutes : Dawn.Num = 72 : Dawn.SetOrRiseAltitude = -1.5 : Dawn.ConsiderLocationAlt = True
+        Dim Back As CSS.BaseTime = ModCalculateZmanim.Convert_String_To_BaseTime(ModCalculateZmanim.Convert_BaseTime_To_String(Dawn))
+        Assert.Equal({72.0, -1.5}, {Back.Num, Back.SetOrRiseAltitude})
+        Assert.True(Back.ConsiderLocationAlt)
+    End Sub
+
+    <Fact>
     Public Sub MonthTableHasTheDayColumnAndOneColumnPerZman()
         Dim g As New Gate("test")
         Dim Month As DataTable = modContent.Content_GregorianMonthTable(ModCivilDate.DateToJD(#3/20/2024 12:00:00 PM#, 0), Jerusalem, 1, g.ZmanimTable("כותל"), g.GetdtLocations())

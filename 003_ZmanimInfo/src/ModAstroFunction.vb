@@ -354,10 +354,10 @@ L10:
                 Dec3 = modKiddush.MoonDeclination(JD0 + 1)
         End Select
         H0 = HoursAngle(Dec2, TP.nLatitude, StandardAlt, 0)
-        ' HoursAngle returns 1E+89 when the body never reaches StandardAlt that day. MaxI = 0 then
-        ' limits the refinement loop to the transit.
+        ' HoursAngle returns 1E+89 when the body never reaches StandardAlt that day. Setting and
+        ' rising then keep that marker, and MaxI = 0 limits the refinement loop to the transit.
         If H0 = 1.0E+89 Then
-            UTtransit = H0
+            UTsetting = H0
             UTrising = H0
             MaxI = 0
         Else
@@ -397,6 +397,7 @@ L10:
             Next
         Next
         UTtransit = JD0UT + M(0)
+        If MaxI = 0 Then Return
         UTrising = JD0UT + M(1)
         UTsetting = JD0UT + M(2)
     End Sub

@@ -155,7 +155,7 @@ Skip:
 
     ''' <summary>
     ''' Returns the visible sunrise or sunset as a JD. The computed event is shifted by a
-    ''' per-location number of seconds, which is looked up by the sun's azimuth.
+    ''' per-location number of seconds, which is looked up by the sun's azimuth at that event.
     ''' </summary>
     Public Function Real_Sunrise_or_sunset(ByVal TP As PlaceProperties, ByVal JD As Double, ByVal SunMode As String) As Double
         Dim FinializeJd As Double, SunRiseJd As Double, Add_Sec As Single, StarData As StarData
@@ -166,7 +166,8 @@ Skip:
         Call RisingTransitSetting(JD, TP, SunSetJd, SunRiseJd, SunTransitJd, "Sun", Add_Sec)
         ' DeltaT is in seconds. Dividing by 86400 converts it to days before the solar position is
         ' taken.
-        FinializeJd = SunRiseJd + DeltaT(SunRiseJd) / 86400
+        FinializeJd = If(SunMode = Av_Sunset, SunSetJd, SunRiseJd)
+        FinializeJd += DeltaT(FinializeJd) / 86400
         Call SunData(FinializeJd, TP, StarData)
 
         Select Case SunMode
@@ -571,7 +572,7 @@ Skip:
                     ' The "True"/"False" text is converted to Boolean. Empty text throws and is
                     ' caught above.
                     Av.ConsiderLocationAlt = St(3)
-                Case Av_Dawn, Av_Nightfall, Av_Dawn_Fixed_Minutes
+                Case Av_Dawn, Av_Nightfall
                     Av.Num = Val(St(1))
                     Av.ConsiderLocationAlt = St(3)
                 Case Av_FixedMinutes_After_Midnight
