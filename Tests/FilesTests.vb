@@ -37,6 +37,21 @@ Public Class FilesTests
     End Sub
 
     <Fact>
+    Public Sub TabDelimitedFileTellsAReadError()
+        Dim file As String = System.IO.Path.Combine(Folder, "months.txt")
+        Dim data(,) As String = Nothing
+        Dim failed As Boolean
+        ' Elul's line, then three of the thirty day lines.
+        SaveUnicodeTextFile(file, "אלול" & vbCrLf & "a" & vbTab & "b" & vbCrLf & "c" & vbCrLf & "d")
+        ReadDataFileTabDelimited(file, data, failed)
+        Assert.True(failed)
+        Assert.Equal({"b", "a"}, {data(1, 0), data(1, 1)})
+        SaveUnicodeTextFile(file, "אלול" & vbCrLf & String.Join(vbCrLf, Enumerable.Repeat("x", 30)))
+        ReadDataFileTabDelimited(file, data, failed)
+        Assert.False(failed)
+    End Sub
+
+    <Fact>
     Public Sub UnicodeTextFileAndFileNames()
         Dim file As String = System.IO.Path.Combine(Folder, "a.txt")
         ' The text is saved as one line, ended by CRLF.

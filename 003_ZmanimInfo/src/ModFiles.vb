@@ -167,9 +167,10 @@ Public Module ModFiles
         DT = ConvertTextToDataTable(AllText)
     End Sub
     ''' <summary>
-    ''' DataArr is resized to 36 by 15. Row 0 and any unused columns stay Nothing.
+    ''' DataArr is resized to 36 by 15. Row 0 and any unused columns stay Nothing. ErrorCase tells
+    ''' the caller whether reading failed.
     ''' </summary>
-    Public Sub ReadDataFileTabDelimited(ByVal FileName As String, ByRef DataArr(,) As String, ByVal ErrorCase As Boolean)
+    Public Sub ReadDataFileTabDelimited(ByVal FileName As String, ByRef DataArr(,) As String, ByRef ErrorCase As Boolean)
         ReDim DataArr(35, 14)
         On Error GoTo L0
         ErrorCase = False
@@ -246,6 +247,8 @@ L0:
                 StreamU = Nothing
                 said = k
             Catch ex As Exception
+                ' Releases the file, so that a retry or a later call can open it.
+                If StreamU IsNot Nothing Then StreamU.Close()
                 If ShowMsgBox AndAlso MsgBox(ex.Message & vbCrLf & FileName & vbCrLf & "Try again?", MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.Yes Then
                     Continue Do
                 End If
@@ -271,6 +274,8 @@ L0:
                 StreamU = Nothing
                 Exit Do
             Catch ex As Exception
+                ' Releases the file, so that a retry or a later call can open it.
+                If StreamU IsNot Nothing Then StreamU.Close()
                 If ShowMsgBox AndAlso MsgBox(ex.Message & vbCrLf & "SaveUnicodeTextFile" & vbCrLf & FileName & vbCrLf & "Try again?", MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.Yes Then
                     Continue Do
                 End If
