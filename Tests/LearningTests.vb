@@ -22,4 +22,9 @@ Public Class LearningTests
         Assert.Equal("נדרים ח, ה-ו", Limud("Mishna Yomit", 1))
         Assert.Equal("נדרים ז,ח - ט,ה", Limud("Weekly Mishna Yomit", 1))
     End Sub
+
+    <Fact>
+    Public Sub ChumashNamesTheWeeksParashaAndTheDaysPortion()
+        Assert.Equal("חומש, ויקרא זכור, רביעי עם פרש^י", ModLimudim.Chumash(#3/20/2024 12:00:00 PM#, Jerusalem, 1))
+    End Sub
 End Class

@@ -511,8 +511,8 @@ Input_Data:
         ' JD + 7 - WeekDay is day 7 of the same week, and its Hebrew date is what the holiday
         ' check and Parasha use.
         NJDTHD(JD + 7 - WeekDay, TP.nTimeZone, CShort(TP.nSummer), year, Mon, day, Hours)
-        IsHag = Hag(year, Mon, Mon, IsChool(TP))
-        If IsHag = "Hag" Then JD += 7
+        IsHag = Hag(year, Mon, day, IsChool(TP))
+        If IsHag = "חג" Then JD += 7
 
         Select Case WeekDay
             Case 2 To 6
@@ -531,7 +531,7 @@ Input_Data:
 
         place = CShort(InStr(fjf, "שבת"))
         If place > 0 And place > 2 Then fjf = Left(fjf, place - 2)
-        strchum = "חומש, " & WeekDayS & "עם פרש^י"
+        strchum = "חומש, " & fjf & ", " & WeekDayS & " עם פרש^י"
 
         Return (strchum)
 
@@ -551,7 +551,7 @@ Input_Data:
         If BegDaf.Str = EndDaf.Str Then
             day = BegDaf.Str & " " & StringsFunctions.Gim(BegDaf.Num) & " - " & StringsFunctions.Gim(EndDaf.Num)
         Else
-            day = BegDaf.Str & " " & StringsFunctions.Gim(BegDaf.Num) & " " & EndDaf.Str & " - " & StringsFunctions.Gim(EndDaf.Num)
+            day = BegDaf.Str & " " & StringsFunctions.Gim(BegDaf.Num) & " - " & EndDaf.Str & " " & StringsFunctions.Gim(EndDaf.Num)
         End If
 
         Return (day)
