@@ -24,6 +24,18 @@ Public Class MoladOmerTests
     End Sub
 
     <Fact>
+    Public Sub HornAngleIsTheOneAtSunsetWhateverTheHour()
+        ' 20 March 2024 in Jerusalem, asked at 10:00 UT and at sunset, 15:50 UT.
+        Dim Horn = Function(UT As Date) As Object
+                       Dim Names(99) As String, Shown(99) As Boolean
+                       For i As Integer = 0 To 99 : Shown(i) = True : Next
+                       Dim Rows As DataTable = modKiddush.DataCurrentMoonAndSunData(DateToJD(UT, 0), Jerusalem, Names, Shown, 0)
+                       Return Rows.Select("Content = 'Moon - Horn Angle'")(0)("Num2")
+                   End Function
+        Assert.Equal(Horn(#3/20/2024 3:50:00 PM#), Horn(#3/20/2024 10:00:00 AM#))
+    End Sub
+
+    <Fact>
     Public Sub OmerDay13()
         Assert.Equal("היום שלשה עשר יום שהם שבוע אחד וששה ימים בעומר", SphiratHaomer(13, "אשכנז"))
         Assert.Equal("יסוד שבגבורה", Sphirot(13))

@@ -823,9 +823,8 @@ Module modKiddush
         ' as 999.
         If Math.Abs(LAGs) > 1000000.0# Then LAGs = 999.0#
 
-        ' Daz is capped at +20° before the polynomial, and negative values are passed
-        ' unchanged.
-        If (Daz < 20.0#) Then
+        ' Daz is capped at 20° either side before the polynomial, which takes only its size.
+        If (Math.Abs(Daz) < 20.0#) Then
             dDaz = Daz
         Else
             dDaz = 20.0#
@@ -870,11 +869,11 @@ Module modKiddush
         EclipHorizon = 180.0# - Zt
 
         ' Angle is the topocentric sun-moon separation, computed from the two altitudes and
-        ' Daz.
+        ' Daz, all at geometric sunset.
         Angle = ArcCosine(Sine(SunDataGeo.Altitude) *
-                          Sine(MoonAltitude) +
+                          Sine(nAltitude) +
                           Cosine(SunDataGeo.Altitude) *
-                           Cosine(MoonAltitude) *
+                           Cosine(nAltitude) *
                            Cosine(Daz))
 
         Llation = Sine(-Daz) *
@@ -1667,7 +1666,7 @@ Module modKiddush
                     ' Same 999 display cap and Indian test as in MoonAndSunData. Note that
                     ' this test uses L1 at the best time.
                     If Math.Abs(LagT) > 1000000.0# Then LagT = 999.0F
-                    If Daz < 20.0# Then
+                    If Math.Abs(Daz) < 20.0# Then
                         Dtemp = Daz
                     Else
                         Dtemp = 20.0#
