@@ -1216,7 +1216,7 @@ Complet_Torah:
                 End Select
 
             Case "מרחשוון", "חשוון"
-                If SelNusach = "אשכנזי" Then
+                If SelNusach = "אשכנז" Then
                     Select Case Wd
                         Case 2
                             Select Case Hdate.Day
@@ -1316,9 +1316,12 @@ Complet_Torah:
                     Case 21 : DayStr = "ז׳ דפסח"
                     Case 22
                         If Chool Then DayStr = "ח׳ דפסח" Else DayStr = "אסרו חג"
+                    Case 26
+                        ' A Friday 27 Nisan moves to Thursday the 26th, a Sunday one to Monday the 28th.
+                        If Zioni AndAlso Wd = 5 Then DayStr = "יום השואה והגבורה"
                     Case 27
                         If Zioni Then
-                            If Not (Wd = 7) And Not (Wd = 1) Then DayStr = "יום השואה והגבורה"
+                            If Not (Wd = 6) And Not (Wd = 1) Then DayStr = "יום השואה והגבורה"
                         End If
                     Case 28
                         If Zioni AndAlso Wd = 2 Then DayStr = "יום השואה והגבורה"
@@ -1700,7 +1703,7 @@ Complet_Torah:
 
                 If ChangeLang Then
                     ctx = "Vayechal Moshe"
-                    ctx = ctx & " (Shemot 32,22)"
+                    ctx = ctx & " (Shemot 32,11)"
                     ctx = ctx & vbNewLine & "Pesol Lecha"
                     ctx = ctx & " (Shemot 34,1)"
 
@@ -1801,7 +1804,7 @@ Complet_Torah:
                         Case 16
                             If ChangeLang Then
                                 ctx = "Bayom Hasheni"
-                                ctx = ctx & " (Bamidbar 29,20)"
+                                ctx = ctx & " (Bamidbar 29,17)"
                             Else
                                 ctx = "וביום השני"
                                 ctx = ctx & " (במדבר כט,יז)"
@@ -1847,8 +1850,8 @@ Complet_Torah:
 
                         Case 17
                             If ChangeLang Then
-                                ctx = vbNewLine & "Bayom Hasheni"
-                                ctx = ctx & " (Bamidbar 29,20)"
+                                ctx = "Bayom Hasheni"
+                                ctx = ctx & " (Bamidbar 29,17)"
                             Else
                                 ctx = "וביום השני"
                                 ctx = ctx & " (במדבר כט,יז)"

@@ -453,7 +453,7 @@ L10:
     Public Function Obliquity(ET As Double) As Double
         Dim Result As Double
         Dim T As Double = (ET - 2451545.0) / 36525
-        Result = 23.444846666666667 - 0.013004166666666666 * T - 0.0000001638888888888889 * T ^ 2 + 0.0000005036111111111111 * T ^ 3
+        Result = 23.439291111111111 - 0.013004166666666666 * T - 0.0000001638888888888889 * T ^ 2 + 0.0000005036111111111111 * T ^ 3
         Return Result
     End Function
 

@@ -868,8 +868,8 @@ Skip:
 
             Case Microsoft.VisualBasic.OpenMode.Output
                 Try
-                    If Check_Preserved_Name AndAlso (Filename.Contains("כסא_רחמים.UniZman") Or Filename.Contains("הרב_טוקצינסקי.UniZman") Or Filename.Contains("Heb_Default.UniZman") Or Filename.Contains("Eng_Default.UniZman") Or Filename.Contains("זמני_הלבנה.UniZman")) AndAlso ShowMsgBox Then
-                        MsgBox(Filename & vbCrLf & "Contains preserved name, Please save with other name!")
+                    If Check_Preserved_Name AndAlso (Filename.Contains("כסא_רחמים.UniZman") Or Filename.Contains("הרב_טוקצינסקי.UniZman") Or Filename.Contains("Heb_Default.UniZman") Or Filename.Contains("Eng_Default.UniZman") Or Filename.Contains("זמני_הלבנה.UniZman")) Then
+                        If ShowMsgBox Then MsgBox(Filename & vbCrLf & "Contains preserved name, Please save with other name!")
                         Exit Sub
                     End If
                     ' Pending edits are committed before writing, so the saved table holds no

@@ -442,7 +442,7 @@ Module StringsFunctions
         Tav = CShort(InStr(GimNumStr, "׳"))
         If Len(GimNumStr) - Tav >= 2 Then _
             GimNumStr = Left(GimNumStr, Len(GimNumStr) - 1) & "״" & Right(GimNumStr, 1)
-        If Len(GimNumStr) = 1 Then GimNumStr = GimNumStr & "׳"
+        If Len(GimNumStr) - Tav = 1 Then GimNumStr = GimNumStr & "׳"
         NumStr = GimNumStr
         If iGim = -1 Then NumStr = NumStr & "-"
       End If
