@@ -1317,7 +1317,8 @@ Complet_Torah:
                     Case 22
                         If Chool Then DayStr = "ח׳ דפסח" Else DayStr = "אסרו חג"
                     Case 26
-                        ' A Friday 27 Nisan moves to Thursday the 26th, a Sunday one to Monday the 28th.
+                        ' A Friday 27 Nisan moves to Thursday the 26th, a Sunday one to Monday the
+                        ' 28th.
                         If Zioni AndAlso Wd = 5 Then DayStr = "יום השואה והגבורה"
                     Case 27
                         If Zioni Then
