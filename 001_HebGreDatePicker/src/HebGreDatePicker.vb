@@ -61,7 +61,7 @@ Public Class HebGreDatePicker
         NJDTLD(SelJd, 0, 0, Lyear, Lmonth, Lday, Hrs)
         InterfaceLanguage = InterfaceLang
         ResetCombox()
-        If InterfaceLanguage = 1 Then
+        If InterfaceLanguage = lHebrew Then
             Me.RightToLeft = Windows.Forms.RightToLeft.Yes
             Me.ToolTip1.SetToolTip(Me.BtnToday, "עבור ליום נוכחי !")
         Else
@@ -112,10 +112,10 @@ Public Class HebGreDatePicker
         ' Adds the 30th day, written as the list writes it, when the list was built for a 29-day
         ' month.
         If Me.CmbHday.Items.Count - 1 < Hday - 1 Then
-            If InterfaceLanguage = 1 Then Me.CmbHday.Items.Add("ל") Else Me.CmbHday.Items.Add("30")
+            If InterfaceLanguage = lHebrew Then Me.CmbHday.Items.Add("ל") Else Me.CmbHday.Items.Add("30")
         End If
         Me.CmbHday.SelectedIndex = Hday - 1
-        If InterfaceLanguage = 1 Then
+        If InterfaceLanguage = lHebrew Then
             ' Month items are built with the Hebrew geresh in place of the apostrophe, so the text
             ' must be converted the same way to match.
             Me.CmbHmonth.Text = HebMonthName(Hyear, Hmonth).Replace("'", "׳")
@@ -241,7 +241,7 @@ Public Class HebGreDatePicker
         Me.CmbLday.MaxDropDownItems = Me.CmbLday.Items.Count
 
         For I = 1 To HebMonthDaysCount(Hyear, Hmonth)
-            If InterfaceLanguage = 1 Or InterfaceLanguage = lYiddish Then
+            If InterfaceLanguage = lHebrew Or InterfaceLanguage = lYiddish Then
                 Me.CmbHday.Items.Add(Gim(I).Replace("׳", "").Replace("״", ""))
             Else
                 Me.CmbHday.Items.Add(I)
@@ -250,7 +250,7 @@ Public Class HebGreDatePicker
         Me.CmbHday.MaxDropDownItems = Me.CmbHday.Items.Count
 
         For I = ListHyearFirstYear To 6000
-            If InterfaceLanguage <> 1 Then
+            If InterfaceLanguage <> lHebrew Then
                 Me.CmbHyear.Items.Add(I)
             Else
                 Me.CmbHyear.Items.Add(Gim(I).Replace("׳", "").Replace("״", ""))
@@ -540,7 +540,7 @@ Public Class HebGreDatePicker
         For I = 0 To L
             NewJD = JD + I * 7
             Hd = JdToHebDate(NewJD, 0)
-            If InterfaceLanguage = 1 Then
+            If InterfaceLanguage = lHebrew Then
                 N = Parasha(Hd, IsChool(TP)).Trim.Replace("^", "״")
             Else
                 N = ParashaEng(Hd, IsChool(TP))
@@ -800,7 +800,7 @@ line240:
         Me.CmbHmonth.Items.Clear()
 
         For I = 1 To N
-            If InterfaceLanguage = 1 Or InterfaceLanguage = lYiddish Then
+            If InterfaceLanguage = lHebrew Or InterfaceLanguage = lYiddish Then
                 S = HebMonthName(Hyear, I).Replace("'", "׳")
             Else
                 S = HebMonthNameEng(Hyear, I)
@@ -899,7 +899,7 @@ line240:
             Case 29 : If Me.CmbHday.Items.Count = 30 Then Me.CmbHday.Items.RemoveAt(29)
             Case 30
                 If Me.CmbHday.Items.Count = 29 Then
-                    If InterfaceLanguage = 1 Then Me.CmbHday.Items.Add("ל") Else Me.CmbHday.Items.Add("30")
+                    If InterfaceLanguage = lHebrew Then Me.CmbHday.Items.Add("ל") Else Me.CmbHday.Items.Add("30")
                 End If
         End Select
         Me.CmbHday.MaxDropDownItems = Me.CmbHday.Items.Count
@@ -1015,7 +1015,7 @@ line240:
     Private Sub CmbHyear_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CmbHyear.KeyDown
         If e.KeyCode <> Keys.Return Then Exit Sub
         Dim TypedYear As Short
-        If InterfaceLanguage = 1 Then
+        If InterfaceLanguage = lHebrew Then
             TypedYear = ArcGim(Me.CmbHyear.Text)
         Else
             Short.TryParse(Me.CmbHyear.Text, TypedYear)
