@@ -433,10 +433,10 @@ Public Class HebGreDatePicker
 
     Public Function Gim(ByVal Number As Short) As String
         Dim I, J As Short
-        Dim Geresh(22) As String
+        Dim GimNumbers(22) As String
         Dim Str1 As String = ""
         Dim GimM As String = ""
-        Dim Gim3 As String
+        Dim Letters As String
         Dim N As Short
         Dim T3, MinHaEleph As Short
         Dim N1 As Short
@@ -445,22 +445,22 @@ Public Class HebGreDatePicker
         If N = 0 Then GimM = "לפני הבריאה" : Return GimM
         ' A negative number is written as its absolute value with a trailing "-".
         If N < 0 Then MinHaEleph = -1 : N = Math.Abs(N)
-        Gim3 = "אבגדהוזחטיכלמנסעפצקרשת"
+        Letters = "אבגדהוזחטיכלמנסעפצקרשת"
         For I = 1 To 9
-            Geresh(I) = CStr(I)
+            GimNumbers(I) = CStr(I)
         Next I
         For I = 1 To 9
-            ' Geresh(1..22) holds 1-9, 10-90 and 100-400, the values of the letters at the same
-            ' positions in Gim3.
-            Geresh(I + 9) = (I * 10)
+            ' GimNumbers(1..22) holds 1-9, 10-90 and 100-400, the values of the letters at the
+            ' same positions in Letters.
+            GimNumbers(I + 9) = (I * 10)
         Next I
         For I = 1 To 4
-            Geresh(I + 18) = (I * 100)
+            GimNumbers(I + 18) = (I * 100)
         Next I
         ' Thousands letter plus geresh. Example: 5784 gives ה׳, then 784 gives תשפד, and gershayim
         ' before the last letter gives ה׳תשפ״ד.
         J = Int(N / 1000)
-        If J >= 1 Then Str1 = Mid(Gim3, J, 1) + "׳"
+        If J >= 1 Then Str1 = Mid(Letters, J, 1) + "׳"
         N1 = (N Mod 1000)
         If N1 = 0 Then
             If J = 1 Then GimM = " אלף"
@@ -472,9 +472,9 @@ Public Class HebGreDatePicker
             T3 = 22
             Dim CurrGim As Short
             Do
-                CurrGim = Geresh(T3)
+                CurrGim = GimNumbers(T3)
                 If T3 = 0 Then Exit Do
-                If N1 >= CurrGim Then Str1 = Str1 + Mid(Gim3, T3, 1) : N1 = N1 - CurrGim
+                If N1 >= CurrGim Then Str1 = Str1 + Mid(Letters, T3, 1) : N1 = N1 - CurrGim
                 T3 -= 1
             Loop
 
@@ -677,12 +677,10 @@ Public Class HebGreDatePicker
             HMonthDay = JdToDay(JD10, 0)
         End If
 
-        Dim retus As String
         ' The sign is the weekday of 1 Tishrei, a letter for the year kind, then the weekday of 15
         ' Nisan (month 7 in a common year, 8 in a leap year). The geresh marks are stripped from
         ' the result.
-        retus = Gim(FirstDay) + SimanStr + Gim(HMonthDay)
-        Return retus.Replace("׳", "")
+        Return (Gim(FirstDay) + SimanStr + Gim(HMonthDay)).Replace("׳", "")
     End Function
     Dim Parashot As DataTable
 
@@ -779,11 +777,10 @@ Public Class HebGreDatePicker
             JdToHebDate.Month = I
             ' Leaves with Month set to the first month whose end lies past the date; Day is then
             ' the offset inside it.
-            If Num1 < (HJday + MonthDays(I)) Then GoTo line240
+            If Num1 < (HJday + MonthDays(I)) Then Exit For
             HJDtmp = HJDtmp + MonthDays(I) : HJday = HJDtmp
 
         Next I
-line240:
         JdToHebDate.Day = 1 + Num1 - HJday
     End Function
 
@@ -930,12 +927,12 @@ line240:
 
 
     Public Function YearDaysCount(ByVal Hyear As Short) As Short 'Days num in year
-        Dim Leap As Boolean = True 'Leap' year
-        Dim Cheshban As Boolean = IsLeap(Hyear) 'False='Cheshban' year
-        If Cheshban = False Then
+        Dim Cheshban As Boolean = True
+        Dim Leap As Boolean = IsLeap(Hyear)
+        If Leap = False Then
             ' Year length: 353/354/355 for a common year, 383/384/385 for a leap year.
             YearDaysCount = 354 + Siman_Year(Hyear)
-        ElseIf Cheshban = Leap Then
+        ElseIf Leap = Cheshban Then
             YearDaysCount = 384 + Siman_Year(Hyear)
         End If
     End Function
