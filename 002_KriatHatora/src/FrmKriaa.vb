@@ -33,9 +33,9 @@ Public Class FrmKriaa
         Dim CompName As String = "כותל"
 
         HebLoc = GateToZmanim.ZmanimTable(CompName)
-        Dim Dec0 As Byte = If(Eng, 0, 1)
+        Dim TextLanguage As Byte = If(Eng, 0, 1)
         Dim CurDate As Date = GateToZmanim.JulDayToDate(hgd.SelJd, 2) ' Date
-        tblTimes = GateToZmanim.Content_Daily_Times(CurDate, HebLoc, MasterLocation, DruidAshkenaz, Parasha, Dec0, "אשכנז")
+        tblTimes = GateToZmanim.Content_Daily_Times(CurDate, HebLoc, MasterLocation, DruidAshkenaz, Parasha, TextLanguage, "אשכנז")
         ' The abbreviations in row 5, column 2 are expanded one by one. May has no entry because
         ' its short and long forms are the same.
         Dim MonthIndex As Short = 5
@@ -69,51 +69,43 @@ Public Class FrmKriaa
     End Sub
     Private Sub UpdateKeria()
         Dim HebDate As ZmanimInfo.CSS.Hebrew_Date
-        Dim tbzxl As DataTable
+        Dim tblKeriaa As DataTable
         Dim tmpStr, CurParasha, DayString As String
 
         Dim Chool, Mukafin As Boolean
 
         Dim CurDate As Date = GateToZmanim.JulDayToDate(hgd.SelJd, 2)
 
-        Dim bytecode As Short
+        Dim Index As Short
         ' Formatting is done in RichTextBox1 itself: Mono's RTF writer turns Hebrew letters into
         ' broken escapes, so an Rtf copy from a detached box would spoil the text.
-        Dim RichText As RichTextBox = RichTextBox1
+        RichTextBox1.Margin = New Padding(5)
 
-        With RichText
-
-            .Font = RichTextBox1.Font
-            .RightToLeft = RichTextBox1.RightToLeft
-            RichTextBox1.Margin = New Padding(5)
-            .Margin = RichTextBox1.Margin
-        End With
-
-        tbzxl = New DataTable
+        tblKeriaa = New DataTable
         Chool = chkChool.Checked
 
         HebDate = GateToZmanim.DateToHebrew_Date(CurDate, 2)
         Mukafin = ChkMukafin.Checked
-        tbzxl = GateToZmanim.Keriah_Pereq_Pasuq(HebDate, Chool, 0, Eng, Mukafin)
+        tblKeriaa = GateToZmanim.Keriah_Pereq_Pasuq(HebDate, Chool, 0, Eng, Mukafin)
 
         Dim i As Short
         Dim j As Short
         ' Blank cells in columns 1 and 3 take the last non-blank value seen. That value carries
         ' across rows as well as between the two columns.
-        If CheckBox1.Checked = True AndAlso tbzxl.Rows.Count > 0 Then
-            tmpStr = tbzxl.Rows(0).Item(1).ToString
-            For i = 0 To tbzxl.Rows.Count - 1
+        If CheckBox1.Checked = True AndAlso tblKeriaa.Rows.Count > 0 Then
+            tmpStr = tblKeriaa.Rows(0).Item(1).ToString
+            For i = 0 To tblKeriaa.Rows.Count - 1
                 For j = 1 To 3 Step 2
-                    CurParasha = tbzxl.Rows(i).Item(j).ToString
+                    CurParasha = tblKeriaa.Rows(i).Item(j).ToString
                     If CurParasha.Trim = "" Then
-                        tbzxl.Rows(i).Item(j) = tmpStr
+                        tblKeriaa.Rows(i).Item(j) = tmpStr
                     Else
-                        tmpStr = tbzxl.Rows(i).Item(j)
+                        tmpStr = tblKeriaa.Rows(i).Item(j)
                     End If
                 Next
             Next
         End If
-        DataGridView1.DataSource = tbzxl
+        DataGridView1.DataSource = tblKeriaa
 
         ' DayOfWeek counts Sunday as 0, so the +1 maps Sunday to 1 and Saturday to 7.
         Select Case CurDate.DayOfWeek + 1
@@ -136,17 +128,17 @@ Public Class FrmKriaa
         End Select
         ' Single-character line ends, as a RichTextBox keeps them, so that the positions found in
         ' Text below are the ones that Select takes under Mono too.
-        RichText.Text = Keriah_Text(HebDate, Chool, 0, Eng, Mukafin, DayString).Replace(vbCrLf, vbLf)
-        If (RichText.Text.Trim = "") Then
+        RichTextBox1.Text = Keriah_Text(HebDate, Chool, 0, Eng, Mukafin, DayString).Replace(vbCrLf, vbLf)
+        If (RichTextBox1.Text.Trim = "") Then
             RichTextBox1.Text = ""
             Exit Sub
         End If
 
         Dim FindSTR As String
         Dim FoundAt As Integer
-        For bytecode = 0 To 8
+        For Index = 0 To 8
             FindSTR = ""
-            Select Case bytecode
+            Select Case Index
                 Case 0
                     ' These search strings must match the letter-spaced headings that Keriah_Text
                     ' builds, one space between letters.
@@ -173,10 +165,10 @@ Public Class FrmKriaa
             ' selection starts on the heading itself: one starting on the line end before it makes
             ' Mono throw and leave the heading uncoloured. A missing heading is skipped, so the
             ' maftir and haftara of a day with fewer readers are coloured too.
-            FoundAt = InStr(RichText.Text, FindSTR) - 1
+            FoundAt = InStr(RichTextBox1.Text, FindSTR) - 1
             If FoundAt < 0 Then Continue For
-            RichText.Select(FoundAt, 10)
-            RichText.SelectionColor = Color.Red
+            RichTextBox1.Select(FoundAt, 10)
+            RichTextBox1.SelectionColor = Color.Red
         Next
 
         Dim Start As Integer
@@ -185,17 +177,17 @@ Public Class FrmKriaa
             ' The nth "(" is paired with the nth ")" because each search resumes after its own
             ' previous hit. On the first pass Start and UpTo are 0, so both searches begin at
             ' position 1.
-            Start = InStr(Start + 1, RichText.Text, "(")
-            UpTo = InStr(UpTo + 1, RichText.Text, ")")
+            Start = InStr(Start + 1, RichTextBox1.Text, "(")
+            UpTo = InStr(UpTo + 1, RichTextBox1.Text, ")")
             If Start <= 0 Or UpTo <= 0 Then Exit Do
             ' Converts the 1-based positions to a selection that covers both brackets. For "(א,ב)"
             ' at the start of the text, Start=1 and UpTo=5 give Select(0, 5).
-            RichText.Select(Start - 1, UpTo - Start + 1)
-            RichText.SelectionColor = Color.Blue
+            RichTextBox1.Select(Start - 1, UpTo - Start + 1)
+            RichTextBox1.SelectionColor = Color.Blue
             Try
                 ' Verse references are drawn at four fifths of the base size, e.g. 15pt becomes
                 ' 12pt. A font that cannot be created leaves the reference at full size.
-                RichText.SelectionFont = New Font(RichText.Font.Name, RichText.Font.Size * 4 / 5)
+                RichTextBox1.SelectionFont = New Font(RichTextBox1.Font.Name, RichTextBox1.Font.Size * 4 / 5)
             Catch ex As Exception
             End Try
         Loop
@@ -205,8 +197,8 @@ Public Class FrmKriaa
         End With
         ' Runs after the table has been bound, so the columns it changes are the ones now on
         ' display.
-        For bytecode = 0 To DataGridView1.Columns.Count - 1
-            DataGridView1.Columns(bytecode).SortMode = DataGridViewColumnSortMode.NotSortable
+        For Index = 0 To DataGridView1.Columns.Count - 1
+            DataGridView1.Columns(Index).SortMode = DataGridViewColumnSortMode.NotSortable
         Next
     End Sub
 
@@ -225,18 +217,18 @@ Public Class FrmKriaa
                               ByVal TimeZone As Single, ByVal Eng As Boolean, ByVal Mukafin As Boolean, ByVal WeekDayString As String) As String
 
         Dim Result As String = ""
-        Dim tbzxl As New DataTable
+        Dim tblKeriaa As New DataTable
 
-        tbzxl = GateToZmanim.Keriah_Pereq_Pasuq(MyHebDate, Chool, TimeZone, Eng, Mukafin)
-        If tbzxl.Rows.Count = 0 Then
+        tblKeriaa = GateToZmanim.Keriah_Pereq_Pasuq(MyHebDate, Chool, TimeZone, Eng, Mukafin)
+        If tblKeriaa.Rows.Count = 0 Then
             Keriah_Text = ""
             Exit Function
         End If
-        Result = tbzxl.TableName & vbCrLf
+        Result = tblKeriaa.TableName & vbCrLf
         Dim arrstr() As String
         ' TableName is expected to hold at least five parts separated by " \ ". Parts 0, 3 and 4
         ' are always shown, and parts 1 and 2 only conditionally.
-        arrstr = Split(tbzxl.TableName, " \ ")
+        arrstr = Split(tblKeriaa.TableName, " \ ")
         Result = "קריאת התורה ביום " & WeekDayString & " " & arrstr(0)
         If arrstr(1).Trim <> "" Then Result = Result & "\ " & arrstr(1)
         ' Like treats part 4 as a pattern, so part 2 is dropped whenever it matches that pattern.
@@ -260,28 +252,28 @@ Public Class FrmKriaa
                 ExtraChar = "ה"
         End Select
 
-        Dim CurParasha As String = tbzxl.Rows(0).Item(1).ToString
+        Dim CurParasha As String = tblKeriaa.Rows(0).Item(1).ToString
         Dim PasuqStart, PasuqEnd, Perek1, Perek2, TmpStr2 As String
         Dim i, j, k As Short
         ' Same gap filling as in UpdateKeria, but always applied and done before columns 1 to 4
         ' are read.
-        For i = 0 To tbzxl.Rows.Count - 1
+        For i = 0 To tblKeriaa.Rows.Count - 1
             'Loop for Filling parashot
             For j = 1 To 3 Step 2
-                TmpStr2 = tbzxl.Rows(i).Item(j).ToString
+                TmpStr2 = tblKeriaa.Rows(i).Item(j).ToString
                 If TmpStr2.Trim = "" Then
-                    tbzxl.Rows(i).Item(j) = CurParasha
+                    tblKeriaa.Rows(i).Item(j) = CurParasha
                 Else
-                    CurParasha = tbzxl.Rows(i).Item(j)
+                    CurParasha = tblKeriaa.Rows(i).Item(j)
                 End If
             Next
-            PasuqStart = tbzxl.Rows(i).Item(1).ToString
-            PasuqEnd = tbzxl.Rows(i).Item(2).ToString
-            Perek1 = tbzxl.Rows(i).Item(3).ToString
-            Perek2 = tbzxl.Rows(i).Item(4).ToString
+            PasuqStart = tblKeriaa.Rows(i).Item(1).ToString
+            PasuqEnd = tblKeriaa.Rows(i).Item(2).ToString
+            Perek1 = tblKeriaa.Rows(i).Item(3).ToString
+            Perek2 = tblKeriaa.Rows(i).Item(4).ToString
             ' Haftarah rows keep their text unchanged. For the others, a leading digit 1 to 5
             ' (ASCII 49 to 53) on the second word selects the book letter and is stripped.
-            If PasuqStart.Contains(" ") And tbzxl.Rows(i).Item(0).ToString <> "הפטרה" Then
+            If PasuqStart.Contains(" ") And tblKeriaa.Rows(i).Item(0).ToString <> "הפטרה" Then
                 ' Records whether column 3 equals the unstripped column 1, so the same stripped
                 ' value can be copied into it.
                 Dim SeperatePE As Boolean = Perek1 = PasuqStart
@@ -313,7 +305,7 @@ Public Class FrmKriaa
             PasuqStart = ExtraChar & "\" & PasuqStart & "\" & PasuqEnd
             PasuqEnd = ExtraChar & "\" & Perek1 & "\" & Perek2
 
-            TmpStr2 = tbzxl.Rows(i).Item(0)
+            TmpStr2 = tblKeriaa.Rows(i).Item(0)
             Dim SpacedStr As String = ""
             ' Spaces out the row title letter by letter, e.g. "שני" becomes "ש נ י ". UpdateKeria
             ' finds and colours the headings by this exact form.
@@ -323,7 +315,7 @@ Public Class FrmKriaa
             Result = Result & vbCrLf & SpacedStr & vbCrLf
             If TmpStr2.Contains("הפטרה") Then
                 ' Haftarah rows show only their two reference columns and no verse text.
-                Result += tbzxl.Rows(i).Item(1) + " \ " + tbzxl.Rows(i).Item(2)
+                Result += tblKeriaa.Rows(i).Item(1) + " \ " + tblKeriaa.Rows(i).Item(2)
             Else
                 Result &= PasuqString(PasuqStart, PasuqEnd)
             End If
@@ -359,11 +351,9 @@ Public Class FrmKriaa
                     Dim TaamNum As Short = InStr(tmpstr2, ",")
                     If TaamNum > 0 Then
                         tmpstr2 = tmpstr2.Substring(0, TaamNum - 1) & "\" & tmpstr2.Substring(TaamNum)
-                        tmpstr2 = tmpstr2
                         Dim AfterTaamNum As Short
                         AfterTaamNum = InStr(TaamNum, tmpstr2, " ")
                         tmpstr2 = tmpstr2.Substring(0, AfterTaamNum - 1) & "-" & tmpstr2.Substring(AfterTaamNum)
-                        tmpstr2 = tmpstr2
                     End If
 
                     tmpstr2 = tmpstr2.Replace("--", " ")
@@ -527,7 +517,7 @@ Public Class FrmKriaa
         JD += (hrs - TimeZone - Summer) / 24
     End Sub
 
-    Private Sub Form1_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrmKriaa_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Me.PnlDate.Controls.Add(hgd)
         AddHandler hgd.Date_Changed, AddressOf UpdateScreen    ' runs when ever the date is changed
         hgd.ListHyearFirstYear = 5600   ' Optional: set the first year in the list
@@ -551,8 +541,7 @@ Public Class FrmKriaa
     End Sub
 
     Private Sub BtnPlus_Click(sender As System.Object, e As System.EventArgs) Handles BtnPlus.Click
-        Dim RichText0 As RichTextBox = RichTextBox1
-        With RichText0
+        With RichTextBox1
             ' Each click scales by 1.2 and rounds with CInt, e.g. 10 becomes 12. Sizes of 60 or
             ' more are not enlarged further.
             If .Font.Size >= 60 Then Exit Sub
@@ -568,8 +557,7 @@ Public Class FrmKriaa
     End Sub
 
     Private Sub BtnMinus_Click(sender As System.Object, e As System.EventArgs) Handles BtnMinus.Click
-        Dim RichText0 As RichTextBox = RichTextBox1
-        With RichText0
+        With RichTextBox1
             ' Sizes of 6 or less are not reduced further. Rounding can land exactly on 6, e.g.
             ' 7/1.2 rounds to 6.
             If .Font.Size <= 6 Then Exit Sub
