@@ -173,10 +173,10 @@ Public Module ModHebDate
         ' is the weekday of 1 Tishrei, then a letter for Siman_Year (ח for -1, כ for 0, ש for 1),
         ' then the weekday of 15 Nisan. The geresh is removed so the code matches the column
         ' headers.
-        Dim Stell As Short, s As String, AA, BB As Short
+        Dim s As String, AA, BB As Short
 
-        Stell = Siman_Year(Hy) : s = ""
-        Select Case Stell
+        s = ""
+        Select Case Siman_Year(Hy)
             Case -1 : s = "ח"
             Case 0 : s = "כ"
             Case 1 : s = "ש"
@@ -335,9 +335,7 @@ Public Module ModHebDate
     ''' Convert from Hebrew date to date
     ''' </summary>
     Public Function HebDateToDate(ByVal HebDate As CSS.Hebrew_Date, ByVal TimeZone As Single) As Date
-        Dim j As Double
-
-        j = HebDateToJd(HebDate, TimeZone) : Return JdToDate(j, TimeZone)
+        Return JdToDate(HebDateToJd(HebDate, TimeZone), TimeZone)
 
     End Function
 
@@ -345,9 +343,7 @@ Public Module ModHebDate
     ''' Take only the day number from hebrew date
     ''' </summary>
     Public Function HebDateToDay(ByVal HebDate As CSS.Hebrew_Date, ByVal TimeZone As Single) As Short
-        Dim j As Double
-
-        j = HebDateToJd(HebDate, TimeZone) : Return JdToDay(j, TimeZone)
+        Return JdToDay(HebDateToJd(HebDate, TimeZone), TimeZone)
 
     End Function
 
@@ -483,9 +479,7 @@ Public Module ModHebDate
 
 
     Public Function DateToHebrew_Date(ByVal MyDate As Date, ByVal TimeZone As Single) As CSS.Hebrew_Date
-        Dim JD As Double
-        JD = DateToJD(MyDate, TimeZone)
-        DateToHebrew_Date = JdToHebDate(JD, TimeZone)
+        DateToHebrew_Date = JdToHebDate(DateToJD(MyDate, TimeZone), TimeZone)
     End Function
 
 
@@ -624,10 +618,9 @@ Public Module ModHebDate
         ' cases that assign nothing keep "חול". Matching is by month name, so leap-year numbering
         ' does not matter. Chool adds the diaspora days: 16 Tishrei and 16 Nisan, 23 Tishrei, 22
         ' Nisan and 7 Sivan.
-        Hag = "חול" : Dim MO As String
+        Hag = "חול"
 
-        MO = HebMonthName(Hy, Hm)
-        Select Case MO
+        Select Case HebMonthName(Hy, Hm)
             Case "תשרי"
                 Select Case Hd
                     Case 1 : Hag = "חג"
@@ -691,7 +684,7 @@ Public Module ModHebDate
         If Not Password_Is_True Then Return "-"
 
         ' The weekday is taken before the fold, while the month still follows the year's numbering.
-        Dim HD As Short = HebDateToDay(MyHebDate, 0)
+        Dim Wd As Short = HebDateToDay(MyHebDate, 0)
         ' Folds leap years to common numbering: Nisan 7, Sivan 9, Av 11.
         If IsLeap(MyHebDate.Year) And MyHebDate.Month > 6 Then MyHebDate.Month -= 1
 
@@ -718,8 +711,8 @@ Public Module ModHebDate
                 If MyHebDate.Day = 7 And Chool Then HagNameByDate = "ב׳ דשבועות"
             Case 11
                 ' 9 Av counts unless the computed weekday is 7; 10 Av counts only when it is 1.
-                If MyHebDate.Day = 9 And Not HD = 7 Then HagNameByDate = "צום תשעה באב"
-                If MyHebDate.Day = 10 And HD = 1 Then HagNameByDate = "צום תשעה באב"
+                If MyHebDate.Day = 9 And Not Wd = 7 Then HagNameByDate = "צום תשעה באב"
+                If MyHebDate.Day = 10 And Wd = 1 Then HagNameByDate = "צום תשעה באב"
         End Select
 
 
@@ -755,7 +748,7 @@ Public Module ModHebDate
         End If
 
 
-        Dim v As Short, Ctx As String
+        Dim SelHd As Short, Ctx As String
         Dim SelHy, SelHm As Short
         Dim Parasha_index As Short = 0, Multiple_readings_parasha As Boolean = False
 
@@ -1004,14 +997,14 @@ Public Module ModHebDate
 
                             Multiple = True : Parasha_index = 3
 
-                            Dim AHdate As CSS.Hebrew_Date, BJd, AsaraJd As Double
+                            Dim AHdate As CSS.Hebrew_Date, BJd, ShabbatJd As Double
 
                             Dim SelDateHg As String
 
                             AHdate = MyHebDate : BJd = HebDateToJd(AHdate, TimeZone)
 
                             ' Moves to the coming Shabbat: Monday adds 5 days, Thursday adds 2.
-                            AsaraJd = BJd + (7) - DayOfWeek
+                            ShabbatJd = BJd + (7) - DayOfWeek
 
                             Dim j As Short
 
@@ -1019,22 +1012,20 @@ Public Module ModHebDate
                             ' a week at a time. A Shabbat from 12 Tishrei on reads Zot Haberacha
                             ' directly.
                             For j = 1 To 2
-                                NJDTHD(AsaraJd, TimeZone, 0, SelHy, SelHm, v, Nothing)
-                                If SelHm = 1 And v >= 12 Then
+                                NJDTHD(ShabbatJd, TimeZone, 0, SelHy, SelHm, SelHd, Nothing)
+                                If SelHm = 1 And SelHd >= 12 Then
                                     Parasha = "זאת הברכה" : GoTo Complet_Torah
                                 End If
-                                SelDateHg = Hag(SelHy, SelHm, v, Chool)
+                                SelDateHg = Hag(SelHy, SelHm, SelHd, Chool)
                                 If SelDateHg = "חג" Or SelDateHg = "חוה^מ" Then
-                                    AsaraJd = AsaraJd + 7
+                                    ShabbatJd = ShabbatJd + 7
                                 Else : Exit For
                                 End If
                             Next j
 
-                            AHdate = JdToHebDate(AsaraJd, TimeZone)
+                            AHdate = JdToHebDate(ShabbatJd, TimeZone)
 
-                            Dim BaalZoTaChodesh As Byte = 1
-
-                            Parasha = ParashaNoAddition(AHdate, Chool, BaalZoTaChodesh)
+                            Parasha = ParashaNoAddition(AHdate, Chool, 1)
 
                             ' A Shabbat whose row is Shemini Atzeret or Simchat Torah maps to Zot
                             ' Haberacha for the weekday reading.
@@ -1097,31 +1088,30 @@ Complet_Torah:
 
         End With
 
-        Dim SefaratAlephSeffer() As String = {"בראשית", "שמות", "ויקרא", "במדבר", "דברים"}
+        Dim SeferNames() As String = {"בראשית", "שמות", "ויקרא", "במדבר", "דברים"}
         Dim SeferIndex As Short = 0
 
         With Keriah_Pereq_Pasuq
 
             If Ts >= 0 Then
-                Dim HebPar As String, HebOrEng As String, MyMultiple As String
+                Dim HebPar As String, ReadingTitle As String
 
                 HebPar = ChangeParashaName(Parasha, Eng)
                 ' Book must hold 1 to 5 for every row found, because it indexes the five book
                 ' names; 0 or an empty value throws.
                 SeferIndex = Val(dv(Ts).Item("Book").ToString)
-                MyMultiple = dv(Ts).Item("קריאה").ToString.Trim
-                HebOrEng = HebPar
+                ReadingTitle = dv(Ts).Item("קריאה").ToString.Trim
                 ' An empty קריאה cell falls back to a title built from the parasha name.
-                If MyMultiple = "" Then
-                    If Multiple Then MyMultiple = HebPar & " לשני וחמישי" Else MyMultiple = "פרשת " & HebPar
+                If ReadingTitle = "" Then
+                    If Multiple Then ReadingTitle = HebPar & " לשני וחמישי" Else ReadingTitle = "פרשת " & HebPar
                 End If
 
 
                 ' The final table name is date \ day name \ reading title \ book \ parasha name,
                 ' the last in the chosen language.
                 .TableName = "" : .TableName &= NookudaDate & " \ " : .TableName &= Ctx & " \ "
-                .TableName &= MyMultiple & " \ " : .TableName &= "ספר " & SefaratAlephSeffer(SeferIndex - 1) & " \ "
-                .TableName &= HebOrEng
+                .TableName &= ReadingTitle & " \ " : .TableName &= "ספר " & SeferNames(SeferIndex - 1) & " \ "
+                .TableName &= HebPar
 
             Else
                 .TableName = NookudaDate
@@ -1431,7 +1421,7 @@ Complet_Torah:
     ''' </summary>
     Public Function WeeksNum(ByVal MyHebDate As CSS.Hebrew_Date) As Short
         'Return the week number from the first day of the Hebrew year
-        Dim tIshra, tToDay As Int32, tYear, tIshraDay As Short
+        Dim tIshra, tToDay As Int32, tDays, tIshraDay As Short
 
         ' Counts weeks from the week that holds 1 Tishrei, with each week starting on weekday 1.
         ' Example: 1 Tishrei on weekday 3 and a date 5 days later gives 5 + 3 - 1 = 7, which is
@@ -1439,8 +1429,8 @@ Complet_Torah:
         ' used.
         tIshra = HebDateToJd(HebrewDate(MyHebDate.Year, 1, 1, 12), 0)
         tIshraDay = JdToDay(tIshra, 0)
-        tToDay = HebDateToJd(HebrewDate(MyHebDate.Year, MyHebDate.Month, MyHebDate.Day, 12), 0) : tYear = tToDay - tIshra + tIshraDay - 1
-        Return Int(tYear / 7)
+        tToDay = HebDateToJd(HebrewDate(MyHebDate.Year, MyHebDate.Month, MyHebDate.Day, 12), 0) : tDays = tToDay - tIshra + tIshraDay - 1
+        Return Int(tDays / 7)
 
     End Function
 
@@ -1637,7 +1627,7 @@ Complet_Torah:
         End Select
 
 
-        SpecialHaftaraOrMaftir = dt.Rows(CInt(The_num_of_the_week)).Item(HebP & " " & HaftaraOrMaftir).ToString.Trim
+        SpecialHaftaraOrMaftir = dt.Rows(The_num_of_the_week).Item(HebP & " " & HaftaraOrMaftir).ToString.Trim
 
 
     End Function
@@ -2508,7 +2498,7 @@ Complet_Torah:
     ''' gives Hebrew, 0 English, and any other value leaves the name untranslated.
     ''' </summary>
     Public Function OnlyOneParasha(ByVal Hdate As CSS.Hebrew_Date, ByVal Chool As Boolean, ByVal TextLang As Byte) As String
-        'Return the only sfaratAlephParasha
+        'Return the parasha name
         Dim Pa As String = ""
 
         Pa = Parasha(Hdate, Chool)
@@ -2534,7 +2524,7 @@ Complet_Torah:
     ''' Hebrew name.
     ''' </summary>
     Public Function ParashaNoAddition(ByVal Hdate As CSS.Hebrew_Date, ByVal Chool As Boolean, ByVal TextLang As Byte) As String
-        'Return the only sfaratAlephParasha
+        'Return the parasha name
         Dim Pa As String = ""
 
         Pa = Parasha(Hdate, Chool)
@@ -2632,7 +2622,7 @@ Complet_Torah:
         ' elapsed months times the mean month. A 19-year cycle has 235 months, and each earlier
         ' year of the current cycle adds 12 or 13. Example: Hy 20 starts cycle 2, so 235 + Hm - 1
         ' months have elapsed. Hm follows the year's own numbering.
-        Dim ASyc, Amli, MyJD As Short, JtMol As Int32, Aj, JdMol As Double
+        Dim ASyc, Amli, CycleYear As Short, JtMol As Int32, Aj, JdMol As Double
 
 
         '1/1/1 D2 19:12:36
@@ -2640,10 +2630,10 @@ Complet_Torah:
 
         Amli = (Hy - 1) - ASyc * 19 : JtMol = 0
 
-        For MyJD = 1 To Amli
+        For CycleYear = 1 To Amli
             JtMol = JtMol + 12
-            If IsLeap(MyJD) = True Then JtMol = JtMol + 1
-        Next MyJD
+            If IsLeap(CycleYear) = True Then JtMol = JtMol + 1
+        Next CycleYear
 
         JtMol = ASyc * 235 + JtMol + Hm - 1
 
@@ -2658,7 +2648,7 @@ Complet_Torah:
     ''' </summary>
     Public Sub MoladLuah(ByRef Hy As Short, ByRef Hm As Short, ByRef DayMol As Short, ByRef HoursMol As Short, ByRef HelekMol As Short, ByRef DaysF1 As Double)
         ' Calculate day and time of Molad of Hebrew month
-        Dim ASyc, Amli, MyJD As Short, JtMol As Integer, JdMol As Double, TP As CSS.PlaceProperties, hoor As Double
+        Dim ASyc, Amli, CycleYear As Short, JtMol As Integer, JdMol As Double, TP As CSS.PlaceProperties, hoor As Double
 
         ASyc = Int((Hy - 1) / 19)
         'Calculate year in the cycle
@@ -2666,11 +2656,11 @@ Complet_Torah:
         Amli = (Hy - 1) - ASyc * 19
         'Calculate the day count of Molad
         JtMol = 0
-        For MyJD = 1 To Amli
+        For CycleYear = 1 To Amli
 
             JtMol = JtMol + 12
-            If IsLeap(MyJD) Then JtMol = JtMol + 1
-        Next MyJD
+            If IsLeap(CycleYear) Then JtMol = JtMol + 1
+        Next CycleYear
 
         JtMol = ASyc * 235 + JtMol + Hm - 1 'Calculate day of molad
         ' The constants added next are 0.20833333 days, which is 5 hours, and 0.00787037 days,
@@ -2701,7 +2691,7 @@ Complet_Torah:
     ''' day 3, giving S(3) שב S(2).
     ''' </summary>
     Public Function Sphirot(ByVal Num As Short) As String
-        Dim S(7) As String, W, v As Short, DayInWeek As String
+        Dim S(7) As String, W, v As Short
 
         If Num = Nothing Or Num > 49 Then : Sphirot = "" : Exit Function : End If
         S(0) = "" : S(1) = "חסד" : S(2) = "גבורה" : S(3) = "תפארת" : S(4) = "נצח" : S(5) = "הוד" : S(6) = "יסוד" : S(7) = "מלכות"
@@ -2709,7 +2699,7 @@ Complet_Torah:
         ' A day that is a multiple of 7 is the seventh day of its week.
         v = Num Mod 7 : If v = 0 Then v = 7
 
-        DayInWeek = S(v) : Sphirot = DayInWeek & " שב" & S(W)
+        Sphirot = S(v) & " שב" & S(W)
 
     End Function
 
@@ -2721,18 +2711,18 @@ Complet_Torah:
     ''' <param name="נוסח">The nusach ("ספרד", "אשכנז", "חבד", "ספרדי")</param>
     Public Function SphiratHaomer(ByVal Num As Short, ByVal נוסח As String) As String
         'Return the count of Omerr in Sazon of Pesach and later 
-        Dim SepharadNusah As String = "", A, B, C, Dh, q As String, W, DayInWeek, Mochlatz As Short, v As Short
+        Dim OmerText As String = "", A, B, C, Dh, q As String, W, DayInWeek, Mochlatz As Short, v As Short
 
         ' Below 20 the count is a single phrase. From 20 on it is tens, then ו and units, then
         ' יום. The weeks part starts from day 7. Example: Num 33 gives tens 3, units 3, and 4
         ' weeks 5 days. "ספרדי" puts לעומר before the weeks, and an unlisted nusach returns an
         ' empty string.
-        If Num = Nothing Or Num > 49 Then Return SepharadNusah
+        If Num = Nothing Or Num > 49 Then Return OmerText
 
         Dim BetuyimRav() As String = {"", "שבוע אחד", "שני שבועות", "שלשה שבועות", "ארבעה שבועות", "חמשה שבועות", "ששה שבועות", "שבעה שבועות"}
         Dim BetuyimDayYahid() As String = {"", "יום אחד", "שני ימים", "שלשה ימים", "ארבעה ימים", "חמשה ימים", "ששה ימים", "שבעה ימים", "שמנה ימים", "תשעה ימים", "עשרה ימים", "אחד עשר יום", "שנים עשר יום", "שלשה עשר יום", "ארבעה עשר יום", "חמשה עשר יום", "ששה עשר יום", "שבעה עשר יום", "שמונה עשר יום", "תשעה עשר יום"}
-        Dim TwentyThrititOn() As String = {"", "עשר", "עשרים", "שלושים", "ארבעים"}
-        Dim ExtensionSpecial() As String = {"", "אחד", "שנים", "שלושה", "ארבעה", "חמשה", "ששה", "שבעה", "שמונה", "תשעה"}
+        Dim TensWords() As String = {"", "עשר", "עשרים", "שלושים", "ארבעים"}
+        Dim UnitsWords() As String = {"", "אחד", "שנים", "שלושה", "ארבעה", "חמשה", "ששה", "שבעה", "שמונה", "תשעה"}
 
         A = "" : B = "" : C = ""
 
@@ -2743,8 +2733,8 @@ Complet_Torah:
         If Num < 20 Then
             A = A & BetuyimDayYahid(Num)
         Else
-            A = A & Dh & TwentyThrititOn(Int(Num / 10)) : Mochlatz = Num Mod 10
-            If Mochlatz > 0 Then A = A & Dh & "ו" & ExtensionSpecial(Mochlatz)
+            A = A & Dh & TensWords(Int(Num / 10)) : Mochlatz = Num Mod 10
+            If Mochlatz > 0 Then A = A & Dh & "ו" & UnitsWords(Mochlatz)
 
             A = A & Dh & "יום"
         End If
@@ -2757,24 +2747,24 @@ Complet_Torah:
         Select Case נוסח
 
             Case "ספרד", "חבד"
-                SepharadNusah = A & Dh & B & C & Dh & "לעומר"
+                OmerText = A & Dh & B & C & Dh & "לעומר"
             Case "אשכנז"
-                SepharadNusah = A & Dh & B & C & Dh & "בעומר"
+                OmerText = A & Dh & B & C & Dh & "בעומר"
             Case "ספרדי"
-                SepharadNusah = A & Dh & "לעומר" & Dh & B & Dh & C
+                OmerText = A & Dh & "לעומר" & Dh & B & Dh & C
         End Select
 
         ' Empty parts leave runs of two or three spaces, so triples are collapsed first, then
         ' doubles.
-        SepharadNusah = SepharadNusah.Replace("   ", " ") : SepharadNusah = SepharadNusah.Replace("  ", " ")
-        SphiratHaomer = SepharadNusah
+        OmerText = OmerText.Replace("   ", " ") : OmerText = OmerText.Replace("  ", " ")
+        SphiratHaomer = OmerText
     End Function
 
     Public Function MoladString(ByVal Hy As Short, ByVal Hm As Short, ByVal MyLanguage As Byte) As String
 
         'Return the molad time string of the month
 
-        Dim HoursMol, HelekMol As Short, DayMolChodesh, A, B, Halek As Short
+        Dim HoursMol, HelekMol As Short, DayMolChodesh, A, B, ClockHour As Short
 
         Dim Hays As Double, Vd As String
 
@@ -2782,10 +2772,8 @@ Complet_Torah:
         ' gives 27 minutes and 14 parts.
         Call MoladLuah(Hy, Hm, DayMolChodesh, HoursMol, HelekMol, Hays) : A = Int(HelekMol / 18) : B = HelekMol - A * 18
 
-        Halek = HoursMol
-
         ' Shifts the hour by 6: 3 becomes 21 and 10 becomes 4.
-        If HoursMol <= 6 Then Halek = HoursMol + 18 Else Halek = HoursMol - 6
+        If HoursMol <= 6 Then ClockHour = HoursMol + 18 Else ClockHour = HoursMol - 6
         ' Labels by the raw hour: 12 or more gives יום, otherwise ליל.
         If HoursMol >= 12 Then Vd = "יום" Else Vd = "ליל"
 
@@ -2796,15 +2784,15 @@ Complet_Torah:
         ' put the weekday on its own line.
         Select Case MyLanguage
             Case 1, 5
-                TellMol = TellMol & Vd & " " & WeekDayNameLang(Int(DayMolChodesh), MyLanguage)
+                TellMol = TellMol & Vd & " " & WeekDayNameLang(DayMolChodesh, MyLanguage)
             Case Else
-                TellMol = TellMol & WeekDayNameLang(Int(DayMolChodesh), MyLanguage) & vbNewLine
+                TellMol = TellMol & WeekDayNameLang(DayMolChodesh, MyLanguage) & vbNewLine
         End Select
 
         ' The fixed base DateTime only carries the clock value for formatting; its date part is
         ' not printed.
         Dim MolTime As New DateTime(2000, 1, 1)
-        MolTime = MolTime.AddHours(Halek)
+        MolTime = MolTime.AddHours(ClockHour)
         MolTime = MolTime.AddMinutes(A)
         TellMol = TellMol & Format(MolTime, " H:mm")
 
