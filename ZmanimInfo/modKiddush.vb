@@ -353,26 +353,22 @@ Module modKiddush
         Dim Lm As Double
         Dim Bm As Double
         Dim ea As Double
-        Dim ra As Double
         ' Obliquity, longitude and latitude are all taken at the same ET, so the equatorial
         ' conversion is consistent.
         ea = Obliquity(ET)
         Lm = MoonLongitude(ET)
         Bm = MoonLatitude(ET)
-        ra = RightAscension(Lm, Bm, ea)
-        MoonRightAscension = ra
+        Return RightAscension(Lm, Bm, ea)
     End Function
 
     Public Function MoonDeclination(ByVal ET As Double) As Double
-        Dim De As Double
         Dim Lm As Double
         Dim Bm As Double
         Dim ea As Double
         ea = Obliquity(ET)
         Lm = MoonLongitude(ET)
         Bm = MoonLatitude(ET)
-        De = Declination(Lm, Bm, ea)
-        MoonDeclination = De
+        Return Declination(Lm, Bm, ea)
     End Function
 
     'Distance of moon from earth.
@@ -398,7 +394,6 @@ Module modKiddush
         Dim LL1 As Double
         Dim Argument As Double
         Dim ii As Short
-        Dim Ld2 As Double
 
         If ET = LastET Then
             MoonDistance = LastRes
@@ -505,9 +500,8 @@ Module modKiddush
 
         ' The mean distance is 385000.56 km and the table sum is converted from metres. At
         ' argument 0, row 1 alone subtracts 20905.355 km.
-        Ld2 = 385000.56 + Sum / 1000.0#
         LastET = ET
-        LastRes = Ld2
+        LastRes = 385000.56 + Sum / 1000.0#
         Return LastRes
 
     End Function
@@ -534,7 +528,7 @@ Module modKiddush
                         ByRef MoonAzimuth As Double,
                         ByVal TP As PlaceProperties)
         Dim HourAngle As Double
-        Dim Parallax_rad As Double
+        Dim ParallaxDeg As Double
 
         MoonLongitude0 = MoonLongitude(ET)
         MoonLatitude0 = MoonLatitude(ET)
@@ -550,11 +544,11 @@ Module modKiddush
         MoonAzimuth = Azimuth(HourAngle,
                               MoonDeclination0,
                               TP.nLatitude)
-        Parallax_rad = Parallax(ET, TP)
+        ParallaxDeg = Parallax(ET, TP)
 
         ' Parallax in altitude is negative and largest at the horizon. With p = 0.95° and
         ' altitude 30°, the correction is about -0.82°.
-        MoonParallax = -ArcSine(Sine(Parallax_rad) *
+        MoonParallax = -ArcSine(Sine(ParallaxDeg) *
                                 Cosine(GeoMoonAltitude))
         MoonRefraction = AtmosphericRefraction(GeoMoonAltitude)
 
@@ -674,7 +668,7 @@ Module modKiddush
                               ByRef MoonAltitude As Double,
                               ByRef SunProperties As StarData,
                               ByVal TP As PlaceProperties)
-        Dim Llation As Double
+        Dim SinHornAngle As Double
         Dim dDaz As Double
         Dim h As Single
         Dim Ja As Double
@@ -734,7 +728,7 @@ Module modKiddush
                           "Molad") -
                           DeltaT(UT) / 86400.0F
 
-        Dim My_UT As Double
+        Dim UTtransit As Double
 
         ' -0.8333° is the customary sunset altitude (refraction plus solar semi-diameter),
         ' giving the visible sunset used for the lag.
@@ -742,7 +736,7 @@ Module modKiddush
                              TP,
                              UTsunset,
                              UTsunrise,
-                             My_UT,
+                             UTtransit,
                              "Sun",
                              -0.8333)
 
@@ -750,7 +744,7 @@ Module modKiddush
                              TP,
                              UTmoonset,
                              UTmoonrise,
-                             My_UT,
+                             UTtransit,
                              "Moon",
                              999)
 
@@ -775,7 +769,7 @@ Module modKiddush
                              TP,
                              UTsunsetGeo,
                              UTsunriseGeo,
-                             My_UT,
+                             UTtransit,
                              "Sun",
                              0)
 
@@ -876,15 +870,15 @@ Module modKiddush
                            Cosine(nAltitude) *
                            Cosine(Daz))
 
-        Llation = Sine(-Daz) *
-                  Cosine(SunDataGeo.Altitude) /
-                  Sine(Angle)
+        SinHornAngle = Sine(-Daz) *
+                       Cosine(SunDataGeo.Altitude) /
+                       Sine(Angle)
 
         ' The arcsine is taken only strictly inside (-1, 1). A zero Angle gives Infinity or
         ' NaN, fails both comparisons, and so also yields the 999 marker.
-        If (Llation > -1.0#) And
-           (Llation < 1.0#) Then
-            MoonKerenA = ArcSine(Llation)
+        If (SinHornAngle > -1.0#) And
+           (SinHornAngle < 1.0#) Then
+            MoonKerenA = ArcSine(SinHornAngle)
         Else
             MoonKerenA = 999.0#
         End If
@@ -969,9 +963,10 @@ Module modKiddush
 #Region "Text for delta T ##.#"
 
     ''' <summary>
-    ''' Builds the current-data table for the UT Julian day NJD. Rows are offered to SSS in a
-    ''' fixed order, and each position in CheckedList and ListStr belongs to one call, so adding
-    ''' or moving a row shifts every later checkbox. Both arrays need one entry per SSS call.
+    ''' Builds the current-data table for the UT Julian day NJD. Rows are offered to
+    ''' AddCheckedRow in a fixed order, and each position in CheckedList and ListStr belongs to
+    ''' one call, so adding or moving a row shifts every later checkbox. Both arrays need one
+    ''' entry per AddCheckedRow call.
     ''' </summary>
     Public Function DataCurrentMoonAndSunData(ByVal NJD As Double,
                                               ByVal TP As PlaceProperties,
@@ -1084,8 +1079,8 @@ Module modKiddush
         ' not shown.
         RisingTransitSetting(NJD, TP, SunsetNJD, SunriseNJD, Transit, "Sun", -0.8333)
 
-        ' Column order must match SSS: 0 row number, 1 English label, 2 col2, 3 col3, 4 Hebrew
-        ' label.
+        ' Column order must match AddCheckedRow: 0 row number, 1 English label, 2 col2, 3 col3,
+        ' 4 Hebrew label.
         DT.Columns.Add("N")
         DT.Columns.Add("Content")
         DT.Columns.Add("Num1")
@@ -1096,7 +1091,7 @@ Module modKiddush
         col2 = WeekdayName(ModCivilDate.JdToDay(NJD, TP.nTimeZone + TP.nSummer), False)
         col3 = WeekdayName(ModCivilDate.JdToDay(NJD, TP.nTimeZone + TP.nSummer), True)
         col4 = "Week Day"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "תאריך עברי"
         YearStr = StringsFunctions.Gim(HebDate2.Year)
@@ -1108,174 +1103,174 @@ Module modKiddush
                " " &
                YearStr.Substring(2, YearStr.Length - 2)
         col4 = "Hebrew Date"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "תאריך לועזי"
         col2 = ModCivilDate.Ldate(NJD, TP.nTimeZone, CShort(TP.nSummer), "dd/mmm/yyyy")
         col4 = "Civil Date"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "זמן אזורי"
         col3 = ModCivilDate.JdToZman(NJD, TP, "Time/24h with seconds", 0, "אשכנז", False)
         col4 = "Zone Time"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         NumFormat = "#########0.00000"
         col1 = "יום יוליאני"
         col3 = Format(NJD, NumFormat)
         col4 = "JD = Julian Day"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "דלתא T"
         col2 = Format(DeltaT(NJD), "###.0") & " Seconds"
         col3 = Format(DeltaT(NJD) / 86400.0F, NumFormat)
         col4 = "delta T"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "יום יוליאני אפימרי"
         col3 = Format(ET, NumFormat)
         col4 = "JDE = Julian Ephemeris Day"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "אורך השמש -גאוצנטרי"
         col2 = DecimalToMinSec(SunLong(ET))
         col3 = Format(SunLong(ET), "###.0000")
         col4 = "Sun - geocentric longitude "
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "אורך הירח -גאוצנטרי"
         col2 = DecimalToMinSec(MoonLongitude0)
         col3 = Format(MoonLongitude0, "###.0000")
         col4 = "Moon - geocentric longitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "מהירות הירח ביממה"
         col2 = ""
         col3 = Format(MoonSpeed, "###.00")
         col4 = "Moon speed (Deg. - day"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "רוחב השמש -גאוצנטרי"
         col2 = DecimalToMinSec(0)
         ' The sun's ecliptic latitude is shown as a fixed 0.
         col3 = Format(0, "##.0000")
         col4 = "Sun - geocentric latitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "רוחב הירח -גאוצנטרי"
         col2 = DecimalToMinSec(MoonLatitude0)
         col3 = Format(MoonLatitude0, "##.0000")
         col4 = "Moon - geocentric latitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "עלייה ישרה-שמש"
         col2 = DecimalToMinSec(SunProperties.RightAscension)
         col3 = Format(SunProperties.RightAscension, "###.000")
         col4 = "Sun - right ascension - RA"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "עלייה ישרה-ירח"
         col2 = DecimalToMinSec(MoonRA)
         col3 = Format(MoonRA, "###.000")
         col4 = "Moon - right ascension - RA"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "נטייה-שמש"
         col2 = DecimalToMinSec(SunProperties.Declination)
         col3 = Format(SunProperties.Declination, "###.000")
         col4 = "Sun - declination"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "נטייה-ירח"
         col2 = DecimalToMinSec(MoonDe)
         col3 = Format(MoonDe, "###.000")
         col4 = "Moon - declination"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "רום גאוצנטרי-שמש"
         col2 = DecimalToMinSec(SunProperties.GeoAltitude)
         col3 = Format(SunProperties.GeoAltitude, "00.000")
         col4 = "Geo. Sun altitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "פרלקס-שמש"
         col2 = DecimalToMinSec(SunProperties.Parallax)
         col3 = Format(SunProperties.Parallax, "0.000")
         col4 = "Sun parallax"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "רפרקציה-שמש"
         col2 = DecimalToMinSec(SunProperties.Refraction)
         col3 = Format(SunProperties.Refraction, "0.000")
         col4 = "Sun refraction"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "רום טופוצנטרי-שמש"
         col2 = DecimalToMinSec(SunProperties.Altitude)
         col3 = Format(SunProperties.Altitude, "###.000")
         col4 = "Topocentric Sun altitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "אזימוט השמש"
         col2 = DecimalToMinSec(SunProperties.Azimuth)
         col3 = Format(SunProperties.Azimuth, "###.000")
         col4 = "Sun azimuth"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "חצות היום"
         col3 = ModCivilDate.JdToZman(Transit, TP, "Time/24h with seconds", 0, "אשכנז", False)
         col4 = "Midday"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "רום גאוצנטרי-ירח"
         col2 = DecimalToMinSec(GeoMoonAltitude)
         col3 = Format(GeoMoonAltitude, "##0.000")
         col4 = "Geo. Moon altitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "פרלקס-ירח"
         col2 = DecimalToMinSec(MoonParallax)
         col3 = Format(MoonParallax, "0.000")
         col4 = "Moon parallax"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "רפרקציה-ירח"
         col2 = DecimalToMinSec(MoonRefraction)
         col3 = Format(MoonRefraction, "0.000")
         col4 = "Moon refraction"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "רום טופוצנטרי-ירח"
         col2 = DecimalToMinSec(MoonAltitude)
         col3 = Format(MoonAltitude, "##0.000")
         col4 = "Topocentric Moon altitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "אזימוט הירח"
         col2 = DecimalToMinSec(MoonAzimuth)
         col3 = Format(MoonAzimuth, "###.000")
         col4 = "Moon azimuth"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "שקיעה גאומטרית של החמה"
         col3 = ModCivilDate.JdToZman(UTsunsetGeo, TP, "Time/24h with seconds", 0, "אשכנז", False)
         col4 = "Geometric Sunset"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "קשת הראייה האנכית הגאומטרית"
         col3 = Format(ArcV, "##0.0")
         col4 = "ArcV at Geo. Sunset"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "הפרש האזימוטים בשקיעה"
         col3 = Format(Daz, "##0.0")
         col4 = "Daz at Geo. Sunset"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "קשת האור בשקיעה הגאומטרית"
         col3 = Format(ArcL, "##0.0")
         col4 = "ArcL at Geo. Sunset"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "הקריטריון ההודי"
         ' The Indian test result is shown only when ArcL is strictly between 0° and 50°.
@@ -1285,128 +1280,128 @@ Module modKiddush
             col3 = "---"
         End If
         col4 = "Indian Test"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "שם המקום"
         col3 = TP.HebName
         col4 = "Select Place Name"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "מעלת האורך"
         col3 = Format(TP.nLongitude, "####.000")
         col4 = "Geographic longitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "מעלת הרוחב"
         col3 = Format(TP.nLatitude, "####.000")
         col4 = "Geographic latitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "הפרש השעות מהזמן האוניברסלי"
         col3 = CStr(TP.nTimeZone + TP.nSummer) & " Hours "
         col4 = "Time difference to UT"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "גובה מעל האופק במטרים"
         col3 = CStr(TP.iHeight)
         col4 = "Geographic Height above horizon"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "גיל הירח בשעות"
         ' Hours since conjunction: ET minus DeltaT is UT, matching RealMolad, which is already
         ' UT.
         col3 = Format(24 * (ET - RealMolad - DeltaT(ET) / 86400.0F), "###.00")
         col4 = "Moon's age - hours"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "אחוז תאורה"
         col3 = Format(Light, "###.00") & "%"
         col4 = "Moon - illuminated fraction of disk"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "זווית קרני הירח  מקו הרום "
         ' The horn angle is shown negated. DataOneNewMoonData negates before storing, so both
         ' tables share one sign.
         col3 = Format(-MoonKerenA, "###")
         col4 = "Moon - Horn Angle"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "זווית אופק-מילקה"
         col3 = Format(EclipHorizon, "###.00")
         col4 = "Angle between ecliptic and horizon "
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "אורך ראשון גאוצנטרי"
         col2 = DecimalToMinSec(L1)
         col3 = Format(L1, "###.0000")
         col4 = "Elongation on ecliptic"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "קשת הראיה"
         col2 = ""
         col3 = Format(KR, "###.0000")
         col4 = "KR"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "אורך ראשון + קשת הראיה"
         col2 = DecimalToMinSec(L1 + KR)
         col3 = Format(L1 + KR, "###.0000")
         col4 = "L1 + KR"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
-        ' col1 was cleared by the previous SSS call, so this row has no Hebrew label.
+        ' col1 was cleared by the previous AddCheckedRow call, so this row has no Hebrew label.
         col3 = Format(LAGs, "##0.0 minutes")
         col4 = "LAG"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "מרחק ארץ-שמש"
         col3 = Format(SunEarthDistance(ET), "###,###,###.0 km")
         col4 = "Sun - distance from Earth"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "מרחק ארץ-ירח"
         col3 = Format(MoonDistance(ET), "###,###,###.0 km ")
         col4 = "Moon - distance from Earth"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "זריחת השמש"
         col3 = ModCivilDate.JdToZman(UTsunrise, TP, "Time/24h with seconds", 0, "אשכנז", False)
         col4 = "Sunrise"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "זריחת הירח"
         col2 = ""
         col3 = ModCivilDate.JdToZman(UTmoonrise, TP, "Time/24h with seconds", 0, "אשכנז", False)
         col4 = "Moon rise"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "שקיעת השמש"
         col3 = ModCivilDate.JdToZman(UTsunset, TP, "Time/24h with seconds", 0, "אשכנז", False)
         col4 = "Sunset"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "הזמן המיטבי"
         col3 = ModCivilDate.JdToZman(UTvision, TP, "Time/24h with seconds", 0, "אשכנז", False)
         col4 = "best time (for first sighting of  the New Moon)"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col1 = "שקיעת הירח"
         col3 = ModCivilDate.JdToZman(UTmoonset, TP, "Time/24h with seconds", 0, "אשכנז", False)
         col4 = "Moonset"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         ' The last three rows also have no Hebrew label.
         col3 = Format(SunMeanLong, "###.0000")
         col4 = "Sun mean longitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col3 = Format(MoonMeanLong, "###.0000")
         col4 = "Moon mean longitude"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         col3 = Format(MoonMeanLong - SunMeanLong, "###.0000")
         col4 = "mean elongation on ecliptic"
-        SSS(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
+        AddCheckedRow(Index, col1, col2, col3, col4, DT, CheckedList, ListStr)
 
         Return DT
     End Function
@@ -1501,23 +1496,23 @@ Module modKiddush
 
         Dim ET1, H1 As Double
         Dim Hdat As Hebrew_Date
-        Dim HebDate2 As Double
+        Dim Day3JD As Double
         Dim ND1, Mon1, NY1 As Integer
 
         ' The date built from day 3 of the month lies after the month's conjunction, so the
         ' backward molad search below lands on that conjunction.
-        Dim MonthImol As Integer = 3
+        Dim DayOfMonth As Integer = 3
         Hdat = ModHebDate.HebrewDate(Hy,
                                      IMonth,
-                                     MonthImol,
+                                     DayOfMonth,
                                      12)
-        HebDate2 = ModHebDate.HebDateToJd(Hdat,
-                                          TP.nTimeZone)
+        Day3JD = ModHebDate.HebDateToJd(Hdat,
+                                        TP.nTimeZone)
 
         ' Molad returns dynamical time, and DeltaT converts it to UT.
-        RealMolad = Molad(HebDate2,
+        RealMolad = Molad(Day3JD,
                           "Molad") -
-                    DeltaT(HebDate2) /
+                    DeltaT(Day3JD) /
                     86400.0F
 
         Dim NJD, tset3, trise, tset1, transit As Double
@@ -1527,8 +1522,8 @@ Module modKiddush
         Dim MoonLat As Double
         Dim T1 As Double
         Dim MoonDe, MoonLong0, MoonParallax, MoonRefraction, MoonRA As Double
-        Dim IndianTest As String
-        Dim Aza, Dtemp, HNek, Ames, Dtsunset As Double
+        Dim sSight As String
+        Dim Aza, Dtemp, HNek, Ames, dRa As Double
         Dim LagT As Single
         Dim dDDe, VSunDeclination, VSunHourAngle, VSunRightAscension As Double
         Dim Zvy As Single
@@ -1606,7 +1601,7 @@ Module modKiddush
                     L1 = L1 - 360.0#
                 End If
 
-                IndianTest = Sight(Lmoon, L1, KR)
+                sSight = Sight(Lmoon, L1, KR)
 
                 T1 = ArcCosine(Cosine(L1) *
                                Cosine(MoonLat))
@@ -1617,7 +1612,7 @@ Module modKiddush
 
                 ' The exact Hebrew "seen in the evening" text from Sight selects the full
                 ' computation.
-                If IndianTest = "הירח יראה בערב" Then
+                If sSight = "הירח יראה בערב" Then
                     MoonData(ET1,
                              MoonLong0,
                              MoonLatitude0,
@@ -1699,13 +1694,13 @@ Module modKiddush
                                       Sine(Zvy) *
                                       Cosine(HNek))
 
-                    Dtsunset = ArcSine(Sine(HNek) *
-                                       Sine(23.44) /
-                                       Sine(Zgeo))
+                    dRa = ArcSine(Sine(HNek) *
+                                  Sine(23.44) /
+                                  Sine(Zgeo))
 
-                    Ames = ArcCosine(Cosine(Dtsunset) *
+                    Ames = ArcCosine(Cosine(dRa) *
                                      Cosine(HNek) +
-                                     Sine(Dtsunset) *
+                                     Sine(dRa) *
                                      Sine(HNek) *
                                      Cosine(Zvy))
 
@@ -1845,14 +1840,14 @@ Module modKiddush
     ''' only when CheckedList(Index) is set. Index then advances and all four column strings are
     ''' cleared for the next row.
     ''' </summary>
-    Public Sub SSS(ByRef Index As Short,
-                   ByRef col1 As String,
-                   ByRef col2 As String,
-                   ByRef col3 As String,
-                   ByRef col4 As String,
-                   ByRef DT As DataTable,
-                   ByVal CheckedList As Boolean(),
-                   ByRef ListStr As String())
+    Public Sub AddCheckedRow(ByRef Index As Short,
+                             ByRef col1 As String,
+                             ByRef col2 As String,
+                             ByRef col3 As String,
+                             ByRef col4 As String,
+                             ByRef DT As DataTable,
+                             ByVal CheckedList As Boolean(),
+                             ByRef ListStr As String())
         ' iCount is the number of rows actually added. It is Static and is reset only when a
         ' build starts with Index = 0.
         Static iCount As Integer
@@ -1891,7 +1886,7 @@ Module modKiddush
             d = -d
             Asign = "-"
         End If
-        Dim HMinSec, Result As String
+        Dim HMinSec As String
         Dim deg As Short = Int(d)
         Dim min As Single = 60.0# * (d - Int(d))
         Dim iMin As Short = Int(min)
@@ -1937,15 +1932,14 @@ Module modKiddush
         If Asign = "-" Then
             d = -d
         End If
-        Result = Asign &
-                 "" &
-                 HMinSec &
-                 Chr(176) &
-                 "" &
-                 HMS &
-                 "'" & hs &
-                 """"
-        Return Result
+        Return Asign &
+               "" &
+               HMinSec &
+               Chr(176) &
+               "" &
+               HMS &
+               "'" & hs &
+               """"
     End Function
 
     ''' <summary>
