@@ -23,7 +23,7 @@ Public Module ModCivilDate
         Dim GmonthSize(12) As Short
         Const VarMonth As String = "31 28 31 30 31 30 31 31 30 31 30 31 "
         Const DirectionOfCalculation As Boolean = True
-        Dim LeapYear As Short
+        Dim DaysBefore As Short
         Dim LMonay, GMonay As Short
         Dim X As Short
         Dim Y As Short
@@ -50,7 +50,7 @@ Public Module ModCivilDate
                 If (Lyear Mod 400 = 0) Then GmonthSize(X) = 31
             End If
         Next X
-        LeapYear = 0
+        DaysBefore = 0
         Select Case OldToNew
             ' Case 0 matches OldToNew = False.
             Case 0
@@ -60,14 +60,14 @@ Public Module ModCivilDate
                 Next Y
                 LMonay = LMonay + NewDay
                 Y = 0
-                LeapYear = 0
-                ' LeapYear holds the running count of days before month Y + 1, not a leap flag.
-                Do While LeapYear + LmonthSize(Y + 1) < LMonay
+                DaysBefore = 0
+                ' DaysBefore holds the running count of days before month Y + 1.
+                Do While DaysBefore + LmonthSize(Y + 1) < LMonay
                     Y = Y + 1
-                    LeapYear = LeapYear + LmonthSize(Y)
+                    DaysBefore = DaysBefore + LmonthSize(Y)
                 Loop
                 OldMonth = Y + 1
-                OldDay = LMonay - LeapYear
+                OldDay = LMonay - DaysBefore
             Case DirectionOfCalculation
                 GMonay = 0
                 For Y = 1 To OldMonth - 1
@@ -77,12 +77,12 @@ Public Module ModCivilDate
                 Y = 0
                 ' Example for 1 March 2001, which is day 60: 31 + 30 = 61 is not below 60, so the
                 ' result is month 2, day 60 - 31 = 29.
-                Do While LeapYear + GmonthSize(Y + 1) < GMonay
+                Do While DaysBefore + GmonthSize(Y + 1) < GMonay
                     Y = Y + 1
-                    LeapYear = LeapYear + GmonthSize(Y)
+                    DaysBefore = DaysBefore + GmonthSize(Y)
                 Loop
                 NewMonth = Y + 1
-                NewDay = GMonay - LeapYear
+                NewDay = GMonay - DaysBefore
         End Select
     End Sub
 #Region "Cross Cule Functions"
@@ -212,79 +212,79 @@ L0:
         Static LYear As Short
         Static LMonth As Short
         Static H1JD As Double
-        Static JdSummerChange As Double
         Static JdSummerEnd As Double
+        Static JdSummerStart As Double
         Static H2JD As Double
         Static DayOfWeek, LDay As Short
         Static MyHours As Single
         Static Hyear, HMonth, HDay As Short
-        Dim Lang As CSS.PlaceProperties
+        Dim StandardTP As CSS.PlaceProperties
         ' A separate properties object with nSummer 0, so weekday lookups are given the
         ' standard-time offset only.
-        Lang = New CSS.PlaceProperties
-        Lang.nTimeZone = TP.nTimeZone
-        Lang.nSummer = 0
+        StandardTP = New CSS.PlaceProperties
+        StandardTP.nTimeZone = TP.nTimeZone
+        StandardTP.nSummer = 0
         ' The civil year is taken on standard time, with Summer passed as 0.
         NJDTLD(JD, TP.nTimeZone, 0, LYear, LMonth, LDay, MyHours)
         Select Case TP.sRegion
             Case "US", "Canada"
                 LDTNJD(H1JD, TP.nTimeZone, 0, LYear, 3, 1, 2)
 
-                DayOfWeek = JdToDay(H1JD, Lang.nSummer + Lang.nTimeZone)
+                DayOfWeek = JdToDay(H1JD, StandardTP.nSummer + StandardTP.nTimeZone)
                 ' Taking 1 as Sunday, H1JD - DayOfWeek + 1 is the Sunday on or before 1 March.
                 ' Adding 14, or 7 when 1 March is itself a Sunday, gives the second Sunday of
-                ' March, which is stored as the start in JdSummerEnd.
+                ' March, the start of summer time.
                 If DayOfWeek > 1 Then
-                    JdSummerEnd = H1JD - DayOfWeek + 1 + 14
+                    JdSummerStart = H1JD - DayOfWeek + 1 + 14
                 Else
-                    JdSummerEnd = H1JD - DayOfWeek + 1 + 7
+                    JdSummerStart = H1JD - DayOfWeek + 1 + 7
                 End If
 
                 LDTNJD(H2JD, TP.nTimeZone, 0, LYear, 10, 31, 2)
 
-                DayOfWeek = JdToDay(H2JD, Lang.nSummer + Lang.nTimeZone)
-                ' The Sunday on or before 31 October plus 7 is the first Sunday of November, which
-                ' is stored as the end in JdSummerChange.
-                JdSummerChange = H2JD - DayOfWeek + 1 + 7
+                DayOfWeek = JdToDay(H2JD, StandardTP.nSummer + StandardTP.nTimeZone)
+                ' The Sunday on or before 31 October plus 7 is the first Sunday of November, the end
+                ' of summer time.
+                JdSummerEnd = H2JD - DayOfWeek + 1 + 7
             Case "Europe"
                 LDTNJD(H1JD, TP.nTimeZone, 0, LYear, 3, 31, 2)
-                DayOfWeek = JdToDay(H1JD, Lang.nSummer + Lang.nTimeZone)
+                DayOfWeek = JdToDay(H1JD, StandardTP.nSummer + StandardTP.nTimeZone)
                 ' 31 March minus (DayOfWeek - 1) is the last Sunday of March. The October lines
                 ' below find the last Sunday of October the same way.
-                JdSummerEnd = H1JD - DayOfWeek + 1
+                JdSummerStart = H1JD - DayOfWeek + 1
 
                 LDTNJD(H2JD, TP.nTimeZone, 0, LYear, 10, 31, 2)
-                DayOfWeek = JdToDay(H2JD, Lang.nSummer + Lang.nTimeZone)
-                JdSummerChange = H2JD - DayOfWeek + 1
+                DayOfWeek = JdToDay(H2JD, StandardTP.nSummer + StandardTP.nTimeZone)
+                JdSummerEnd = H2JD - DayOfWeek + 1
             Case "Cairo"
                 LDTNJD(H1JD, TP.nTimeZone, 0, LYear, 4, 30, 2)
-                DayOfWeek = JdToDay(H1JD, Lang.nSummer + Lang.nTimeZone)
+                DayOfWeek = JdToDay(H1JD, StandardTP.nSummer + StandardTP.nTimeZone)
                 ' Adding 6 reaches the Friday of 30 April's week. Stepping back 7 when 30 April
                 ' falls before Friday gives the last Friday on or before 30 April; for a Saturday
                 ' it is 29 April.
-                JdSummerEnd = H1JD - DayOfWeek + 6
-                If DayOfWeek < 6 Then JdSummerEnd = JdSummerEnd - 7
+                JdSummerStart = H1JD - DayOfWeek + 6
+                If DayOfWeek < 6 Then JdSummerStart = JdSummerStart - 7
 
                 Static Ending As Double
                 LDTNJD(Ending, TP.nTimeZone, 0, LYear, 9, 30, 2)
-                DayOfWeek = JdToDay(Ending, Lang.nSummer + Lang.nTimeZone)
+                DayOfWeek = JdToDay(Ending, StandardTP.nSummer + StandardTP.nTimeZone)
                 ' This follows the same pattern with +5 for Thursday, giving the last Thursday on
                 ' or before 30 September.
-                JdSummerChange = Ending - DayOfWeek + 5
-                If DayOfWeek < 5 Then JdSummerChange = JdSummerChange - 7
+                JdSummerEnd = Ending - DayOfWeek + 5
+                If DayOfWeek < 5 Then JdSummerEnd = JdSummerEnd - 7
             Case "Australasia"
-                Dim JdSummerStart As Double
-                LDTNJD(JdSummerStart, TP.nTimeZone, 0, LYear, 3, 31, 3)
-                DayOfWeek = JdToDay(JdSummerStart, Lang.nSummer + Lang.nTimeZone)
-                JdSummerChange = JdSummerStart - DayOfWeek + 1
+                Dim March31JD As Double
+                LDTNJD(March31JD, TP.nTimeZone, 0, LYear, 3, 31, 3)
+                DayOfWeek = JdToDay(March31JD, StandardTP.nSummer + StandardTP.nTimeZone)
+                JdSummerEnd = March31JD - DayOfWeek + 1
 
                 LDTNJD(H2JD, TP.nTimeZone, 0, LYear, 10, 31, 2)
-                DayOfWeek = JdToDay(H2JD, Lang.nSummer + Lang.nTimeZone)
-                JdSummerEnd = H2JD - DayOfWeek + 1
+                DayOfWeek = JdToDay(H2JD, StandardTP.nSummer + StandardTP.nTimeZone)
+                JdSummerStart = H2JD - DayOfWeek + 1
 
                 ' Here summer time spans the year end, so the result is 0 between the last Sunday
                 ' of March (taken at 03:00) and the last Sunday of October, and 1 otherwise.
-                If JD > JdSummerChange And JD < JdSummerEnd Then
+                If JD > JdSummerEnd And JD < JdSummerStart Then
                     AutoSummerTime = 0
                 Else
                     AutoSummerTime = 1
@@ -294,28 +294,28 @@ L0:
                 NJDTHD(JD, TP.nTimeZone, 0, Hyear, HMonth, HDay, MyHours)
                 ' Hyear - 3760 is the civil year that holds the spring of Hebrew year Hyear. 10
                 ' Tishrei of Hyear falls in the autumn before that spring, so in this branch
-                ' JdSummerChange comes earlier than JdSummerEnd.
+                ' JdSummerEnd comes earlier than JdSummerStart.
                 LYear = Hyear - 3760
 
-                Dim ShabatHagadol As Double
-                LDTNJD(ShabatHagadol, TP.nTimeZone, 0, LYear, 4, 2, 2)
-                DayOfWeek = JdToDay(ShabatHagadol, Lang.nSummer + Lang.nTimeZone)
+                Dim April2JD As Double
+                LDTNJD(April2JD, TP.nTimeZone, 0, LYear, 4, 2, 2)
+                DayOfWeek = JdToDay(April2JD, StandardTP.nSummer + StandardTP.nTimeZone)
                 ' This steps back to the last Friday before 2 April. With 2 April on a Saturday
                 ' (7) that is 1 April; with 2 April on a Friday (6) it is 26 March.
-                JdSummerEnd = ShabatHagadol - DayOfWeek + 6
-                If DayOfWeek <= 6 Then JdSummerEnd = JdSummerEnd - 7
+                JdSummerStart = April2JD - DayOfWeek + 6
+                If DayOfWeek <= 6 Then JdSummerStart = JdSummerStart - 7
 
 
-                Dim HoshanaRabbah As Double
-                HoshanaRabbah = HebDateToJd(HebrewDate(Hyear, 1, 10, 2), TP.nTimeZone)
-                DayOfWeek = JdToDay(HoshanaRabbah, Lang.nSummer + Lang.nTimeZone)
+                Dim YomKippurJD As Double
+                YomKippurJD = HebDateToJd(HebrewDate(Hyear, 1, 10, 2), TP.nTimeZone)
+                DayOfWeek = JdToDay(YomKippurJD, StandardTP.nSummer + StandardTP.nTimeZone)
                 ' This is the Sunday on or before 10 Tishrei.
-                JdSummerChange = HoshanaRabbah - DayOfWeek + 1
-                If DayOfWeek < 1 Then JdSummerChange = JdSummerChange - 7
+                JdSummerEnd = YomKippurJD - DayOfWeek + 1
+                If DayOfWeek < 1 Then JdSummerEnd = JdSummerEnd - 7
 
-                ' Summer time (1) runs from the start of the Hebrew year up to JdSummerChange and
-                ' again after JdSummerEnd. Winter (0) lies between them.
-                If JD > JdSummerEnd Or JD < JdSummerChange Then
+                ' Summer time (1) runs from the start of the Hebrew year up to JdSummerEnd and
+                ' again after JdSummerStart. Winter (0) lies between them.
+                If JD > JdSummerStart Or JD < JdSummerEnd Then
                     AutoSummerTime = 1
                 Else
                     AutoSummerTime = 0
@@ -325,10 +325,9 @@ L0:
                 AutoSummerTime = 0
                 Exit Function
         End Select
-        ' 1 means summer time. In the US, Europe and Cairo branches, JdSummerEnd holds the start
-        ' of summer time and JdSummerChange holds its end, so the open span between them is
-        ' summer.
-        AutoSummerTime = Abs(CShort(JD > JdSummerEnd And JD < JdSummerChange))
+        ' 1 means summer time. In the US, Europe and Cairo branches, the open span between
+        ' JdSummerStart and JdSummerEnd is summer.
+        AutoSummerTime = Abs(CShort(JD > JdSummerStart And JD < JdSummerEnd))
     End Function
 
     Sub NJDTLD(ByVal JD As Double, ByVal TimeZone As Single, ByVal Summer As Short,
@@ -344,7 +343,7 @@ L0:
         ' and summer offset first turn UT into local time.
         Z = CInt(JD + (TimeZone + Summer) / 24)
 
-        Dim A, alpha, B, C, H, X, Y, M, D, Year As Integer
+        Dim A, alpha, B, C, H, X, DayOfMonth, M, D, Year As Integer
         ' 2299161 is 15 October 1582, the first Gregorian day. Earlier day numbers are read as
         ' Julian calendar dates.
         H = 2299161
@@ -355,21 +354,21 @@ L0:
             A = Z
         End If
 
-        B = CInt(A + 1524)
+        B = A + 1524
         ' 6680 * 365.25 = 2439870, so this equals Int((B - 122.1) / 365.25).
         C = CInt(Int(6680 + ((B - 2439870) - 122.1) / 365.25))
         D = CInt(365 * C + Int(0.25 * C))
         X = CInt(Int((B - D) / 30.6001))
-        Y = CInt(B - D - Int(30.6001 * X))
+        DayOfMonth = CInt(B - D - Int(30.6001 * X))
         ' Worked example, JD 2451545.0 at zone 0: alpha 15, A 2451558, B 2453082, C 6715, D
         ' 2452653, X 14, day 1, month 13 - 12 = 1, year 2000, which gives 1 January 2000.
-        M = CInt(X - 1)
+        M = X - 1
         If M > 12 Then M = M - 12
-        Year = CInt(C - 4715)
+        Year = C - 4715
         ' The year is C - 4716 for March to December and C - 4715 for January and February.
         If M > 2 Then Year = Year - 1
         Lm = CShort(M)
-        Ld = CShort(Y)
+        Ld = CShort(DayOfMonth)
         Ly = CShort(Year)
     End Sub
 
@@ -385,36 +384,35 @@ L0:
                     ByVal Format As String) As String
         Dim A As String
         Dim B As String
-        Dim Lhr As Short
-        Dim Lsy As String
-        Dim Lmmm As String
         Dim Ldd As Short
+        Dim MonthText As String
+        Dim YearText As String
+        Dim Lmm As Short
         Dim Lyr As Short
-        Dim Z As Single
-        ' NJDTLD fills year, month and day in that order, so Lyr gets the year, Ldd the month and
-        ' Lhr the day. Lmmm later holds the year text.
-        NJDTLD(JD, TimeZone, Summer, Lyr, Ldd, Lhr, Z)
+        Dim Lhr As Single
+        ' NJDTLD fills year, month and day in that order, into Lyr, Lmm and Ldd.
+        NJDTLD(JD, TimeZone, Summer, Lyr, Lmm, Ldd, Lhr)
         A = " DEC NOV OCT SEP AUG JUL JUN MAY APR MAR FEB JAN"
-        B = Lhr.ToString
+        B = Ldd.ToString
         ' Entries are 4 characters counted back from the end, so month m starts at 50 - 4m. Month
         ' 3 gives position 38, which is "MAR".
-        Lsy = Mid$(A, 50 - Ldd * 4, 3)
-        Lmmm = Lyr.ToString
+        MonthText = Mid$(A, 50 - Lmm * 4, 3)
+        YearText = Lyr.ToString
         Select Case Format
             Case "dd/mmm/yyyy"
-                Ldate = B & "/" & Lsy & "/" & Lmmm
+                Ldate = B & "/" & MonthText & "/" & YearText
             Case "dd/mmm"
-                Ldate = B & "/" & Lsy
+                Ldate = B & "/" & MonthText
             Case "mmm/dd/yyyy"
-                Ldate = Lsy & "/" & B & "/" & Lmmm
+                Ldate = MonthText & "/" & B & "/" & YearText
             Case "mmm/dd"
-                Ldate = Lsy & "/" & B
+                Ldate = MonthText & "/" & B
             ' Any other format string gives dd-mm-yyyy with a two-digit day and month.
             Case Else
-                Lsy = Ldd.ToString
-                If Ldd < 10 Then Lsy = "0" & Lsy
-                If Lhr < 10 Then B = "0" & B
-                Ldate = B & "-" & Lsy & "-" & Lmmm
+                MonthText = Lmm.ToString
+                If Lmm < 10 Then MonthText = "0" & MonthText
+                If Ldd < 10 Then B = "0" & B
+                Ldate = B & "-" & MonthText & "-" & YearText
         End Select
     End Function
 
@@ -575,7 +573,7 @@ L0:
             SelViewTopic = vals(1)
         End If
         ' JD exactly -1e-18 returns an empty string, and magnitudes of 1e50 or more return "-".
-        If JD = -0.000000000000000001 Then Return ""
+        If JD = JdNoView Then Return ""
         S2 = ""
         S = ""
         LSelVal = ""
@@ -589,23 +587,23 @@ L0:
         Select Case SelView
             Case "Tokachinsky"
                 Dim Lhr As Single
-                Dim Lsy As Short
+                Dim Ldd As Short
                 Dim Lmmm As Short
                 Dim Lyr As Short
-                NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
+                NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
                 Select Case SelViewTopic
                     Case "Tak_Alot"
-                        Return Tokatzinski(Lmmm, Lsy, 1)
+                        Return Tokatzinski(Lmmm, Ldd, 1)
                     Case "tak_Sunrise"
-                        Return Tokatzinski(Lmmm, Lsy, 2)
+                        Return Tokatzinski(Lmmm, Ldd, 2)
                     Case "tak_Sof_KS"
-                        Return Tokatzinski(Lmmm, Lsy, 3)
+                        Return Tokatzinski(Lmmm, Ldd, 3)
                     Case "tak_Mg"
-                        Return Tokatzinski(Lmmm, Lsy, 4)
+                        Return Tokatzinski(Lmmm, Ldd, 4)
                     Case "tak_Sunset"
-                        Return Tokatzinski(Lmmm, Lsy, 5)
+                        Return Tokatzinski(Lmmm, Ldd, 5)
                     Case "tak_Motzae"
-                        Return Tokatzinski(Lmmm, Lsy, 6)
+                        Return Tokatzinski(Lmmm, Ldd, 6)
                 End Select
             Case "Civil"
 
@@ -618,25 +616,25 @@ L0:
                         Return WeekDayNameLang(CDay, TextLanguage)
                     Case "Day of month"
                         Dim Lhr As Single
-                        Dim Lsy As Short
+                        Dim Ldd As Short
                         Dim Lmmm As Short
                         Dim Lyr As Short
-                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
-                        Return CStr(Lsy)
+                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
+                        Return CStr(Ldd)
                     Case "Month"
                         Dim Lhr As Single
-                        Dim Lsy As Short
+                        Dim Ldd As Short
                         Dim Lmmm As Short
                         Dim Lyr As Short
-                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
+                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
                         Return LangLoaziMonthName(Lmmm, TextLanguage)
                     Case "Year"
 
                         Dim Lhr As Single
-                        Dim Lsy As Short
+                        Dim Ldd As Short
                         Dim Lmmm As Short
                         Dim Lyr As Short
-                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
+                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
                         Return CStr(Lyr)
                     Case "Day && Month && Year"
                         Return Ldate(JD, TP.nTimeZone, TP.nSummer, "dd/mmm/yyyy")
@@ -648,20 +646,18 @@ L0:
                         Return Ldate(JD, TP.nTimeZone, TP.nSummer, "mmm/dd")
                     Case "Days from year start"
 
-                        Dim DaysFromYearStart As String
                         Dim EndOfYearDays, StartOfYearDays As Double
                         Dim Lhr As Single
-                        Dim Lsy As Short
+                        Dim Ldd As Short
                         Dim Lmmm As Short
                         Dim Lyr As Short
-                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
+                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
                         LDTNJD(StartOfYearDays, mTimeZone, mSummer, Lyr, 1, 1, Lhr)
                         LDTNJD(EndOfYearDays, mTimeZone, mSummer, Lyr, 12, 31, Lhr)
                         ' Returns the days left in the year, a tab, then the day of the year, both
                         ' at the same clock time. 1 January of a common year gives "364", tab, "
                         ' 1".
-                        DaysFromYearStart = CInt(EndOfYearDays - JD).ToString & vbTab & " " & CInt(JD - StartOfYearDays + 1).ToString
-                        Return DaysFromYearStart
+                        Return CInt(EndOfYearDays - JD).ToString & vbTab & " " & CInt(JD - StartOfYearDays + 1).ToString
                     Case "Weeks numbers"
                         Dim Week As Short
                         Dim D As Date
@@ -672,41 +668,41 @@ L0:
                         Return Week.ToString
                     Case "2001"
                         Dim Lhr As Single
-                        Dim Lsy As Short
+                        Dim Ldd As Short
                         Dim Lmmm As Short
                         Dim Lyr As Short
-                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
+                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
                         Dim Dm, Ds As Short
                         ' Maps the civil date into NewLdate's 31/30-day layout. "2001" returns the
                         ' day and "2000" the month name.
-                        NewLdate(Lyr, Lmmm, Lsy, Dm, Ds, True)
+                        NewLdate(Lyr, Lmmm, Ldd, Dm, Ds, True)
                         Return CStr(Ds)
                     ' Numeric Case labels match topics given as digit strings, so "31" matches
                     ' Case 31.
                     Case 31
                         Dim Lhr As Single
-                        Dim Lsy As Short
+                        Dim Ldd As Short
                         Dim Lmmm As Short
                         Dim Lyr As Short
-                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
-                        Dim D As New Date(Lyr, Lmmm, Lsy)
+                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
+                        Dim D As New Date(Lyr, Lmmm, Ldd)
                         ' Short Date follows the current culture.
                         Return Format(D, "Short Date")
                     Case "2000"
                         Dim Lhr As Single
-                        Dim Lsy As Short
+                        Dim Ldd As Short
                         Dim Lmmm As Short
                         Dim Lyr As Short
-                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
+                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
                         Dim Ln, Lm As Short
-                        NewLdate(Lyr, Lmmm, Lsy, Lm, Ln, True)
+                        NewLdate(Lyr, Lmmm, Ldd, Lm, Ln, True)
                         Return LangLoaziMonthName(Lm, TextLanguage)
                     Case 26
                         Dim Lhr As Single
-                        Dim Lsy As Short
+                        Dim Ldd As Short
                         Dim Lmmm As Short
                         Dim Lyr As Short
-                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Lsy, Lhr)
+                        NJDTLD(JD, mTimeZone, mSummer, Lyr, Lmmm, Ldd, Lhr)
                         LSelVal = WeeklyDafYomi(JD, TP)
                     Case 27
                         LSelVal = LdateWeekly(JD, TP)
@@ -730,13 +726,13 @@ L0:
                 SalisSTR = ""
                 Select Case SelViewTopic
                     Case "Relative Hour"
-                        Dim UnixTimeStamp, A As Double
+                        Dim SunriseJD, SunsetJD As Double
                         ' The sunset value minus the sunrise value, taken as days, divided by 12
                         ' gives one seasonal hour. A 13-hour day shows 1:05:00.
-                        A = CalcBaseTime(JD, TempSunset(IsChool(TP)), TP)
-                        UnixTimeStamp = CalcBaseTime(JD, TempSunrise(IsChool(TP)), TP)
+                        SunsetJD = CalcBaseTime(JD, TempSunset(IsChool(TP)), TP)
+                        SunriseJD = CalcBaseTime(JD, TempSunrise(IsChool(TP)), TP)
                         DTime = New Date(2000, 1, 1)
-                        DTime = DTime.AddDays((A - UnixTimeStamp) / 12)
+                        DTime = DTime.AddDays((SunsetJD - SunriseJD) / 12)
                         MyFormat = "H:mm:ss"
                     Case "12h with seconds"
                         ' The 12-hour formats carry no AM/PM marker.
@@ -803,12 +799,10 @@ L0:
 
                     Case "Kriat Hatora"
                         Dim D As Short
-                        S = ""
                         D = JdToDay(JD, TP.nSummer + TP.nTimeZone)
                         MyDate = JdToHebDate(JD, TP.nSummer + TP.nTimeZone)
 
-                        S = Kriat_Hatora(MyDate, D, IsChool(TP), TextLanguage)
-                        Return S
+                        Return Kriat_Hatora(MyDate, D, IsChool(TP), TextLanguage)
                     Case "Begin Kiddush 3"
                         Dim Hyear, Hmonth, Hday As Short
                         Dim Hs As Single
@@ -846,7 +840,7 @@ L0:
                         End If
                     Case "Molad"
                         Dim Hyear, Hmonth, Hday As Short
-                        Dim Mhyear, Mhhh, Mhours As Short
+                        Dim Mhyear, Mhmonth, Mhday As Short
                         Dim Hs As Single
                         NJDTHD(JD, mTimeZone, mSummer, Hyear, Hmonth, Hday, Hs)
                         Dim MD As Short
@@ -855,9 +849,8 @@ L0:
                         ' day 3 to 10 of the next month, so the molad shown belongs to the coming
                         ' month.
                         If Hday >= 23 And Hday < 30 And MD = 7 Then
-                            ' Here Mhours receives the Hebrew day.
-                            NJDTHD(JD + 10, mTimeZone, mSummer, Mhyear, Mhhh, Mhours, Hs)
-                            Return MoladString(Mhyear, Mhhh, 1).Replace(vbNewLine, " ")
+                            NJDTHD(JD + 10, mTimeZone, mSummer, Mhyear, Mhmonth, Mhday, Hs)
+                            Return MoladString(Mhyear, Mhmonth, 1).Replace(vbNewLine, " ")
                         Else
                             Return ""
                         End If
@@ -977,7 +970,6 @@ L0:
                         End If
                         Select Case TextLanguage
                             Case 1
-                                ParashaName = ParashaName
                             Case 0
                                 ParashaName = ParashaEng(MyDate, IsChool(TP))
                         End Select
@@ -1227,8 +1219,6 @@ L0:
                             Return Strut.Str
                         End If
                     Case "Daf Yerushalmi"
-                        Dim DafText As String
-                        DafText = ""
                         Dim Strut As CSS.StringAndNumberAndBoolean
                         Strut = DafYomiJerusalme(JD, TP, TextLanguage)
                         If Strut.Str <> "-" And Strut.Str <> "לא נהג" Then
@@ -1238,8 +1228,7 @@ L0:
                                 Return Strut.Str & " " & Strut.Num.ToString
                             End If
                         Else
-                            DafText = Strut.Str
-                            Return DafText
+                            Return Strut.Str
                         End If
 
                 End Select
@@ -1252,20 +1241,19 @@ EndFunc:
     Function LdateWeekly(ByVal JD As Double, ByVal TP As CSS.PlaceProperties) As String
 
         Dim l(1) As String
-        Dim LeapTest As Single
+        Dim Lhr As Single
         Dim Di As Integer
-        Dim TmpJd As Integer
-        Dim Lhr As Short
-        Dim Lmmm As Short
+        Dim WeekDayNum As Integer
         Dim Ldd As Short
-        TmpJd = JdToDay(JD, TP.nSummer + TP.nTimeZone)
+        Dim Lmmm As Short
+        Dim Lyr As Short
+        WeekDayNum = JdToDay(JD, TP.nSummer + TP.nTimeZone)
         ' Taking 1 as Sunday, Di 1 and 7 give Sunday and Saturday of JD's week. Int(Di / 6) stores
         ' them at index 0 and 1.
         For Di = 1 To 7 Step 6
-            ' The argument order is year, month, day, so Ldd receives the year and Lhr the day. No
-            ' summer offset is applied.
-            NJDTLD(JD + Di - TmpJd, TP.nTimeZone, 0, Ldd, Lmmm, Lhr, LeapTest)
-            l(Int(Di / 6)) = LmonthNameHeb(Lmmm) & " " & Trim(Str(Lhr))
+            ' No summer offset is applied.
+            NJDTLD(JD + Di - WeekDayNum, TP.nTimeZone, 0, Lyr, Lmmm, Ldd, Lhr)
+            l(Int(Di / 6)) = LmonthNameHeb(Lmmm) & " " & Trim(Str(Ldd))
         Next Di
         Dim X() As String
         Dim Y() As String
@@ -1277,8 +1265,6 @@ EndFunc:
         ' otherwise it is "Sun Month - Sat Month". The split relies on each month name from
         ' LmonthNameHeb being one word.
         If X(0) = Y(0) Then
-            Dim D As Integer
-            D = UBound(X)
             Ret = Y(1) & " - " & X(1) & " " & X(0)
         Else
             Ret = X(1) & " " & X(0) & " - " & Y(1) & " " & Y(0)
@@ -1294,9 +1280,7 @@ EndFunc:
     ''' Lets literals write ^ where the output needs a double quote.
     ''' </summary>
     Function GM(ByVal Str As String) As String
-        Dim S As String
-        S = Replace(Str, "^", ControlChars.Quote)
-        Return S
+        Return Replace(Str, "^", ControlChars.Quote)
     End Function
 
     Function JdToDay(ByVal JD As Double, ByVal TimeZone As Single) As Short

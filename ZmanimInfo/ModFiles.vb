@@ -30,7 +30,7 @@ Public Module ModFiles
             MyValueArr = Split(MyRows(t), vbTab)
             ' Reading stops at the first line with fewer fields than the header, such as an empty
             ' last line, and every line after it is ignored. Extra fields are dropped.
-            If UBound(MyValueArr) < UBound(ColStr) Then MyValueArr = MyValueArr : Exit For
+            If UBound(MyValueArr) < UBound(ColStr) Then Exit For
 
             Dim DR As DataRow = DT.NewRow()
             For W = 0 To UBound(ColStr)
@@ -82,7 +82,7 @@ Public Module ModFiles
         For I = 3 To UBound(MyRows)
             MyValueArr = Split(MyRows(I), vbTab)
 
-            If UBound(MyValueArr) < UBound(ColStr) Then MyValueArr = MyValueArr : Exit For
+            If UBound(MyValueArr) < UBound(ColStr) Then Exit For
 
             Dim DR As DataRow = DT.NewRow()
             For W = 0 To UBound(ColStr)
@@ -119,7 +119,7 @@ Public Module ModFiles
     Public Function ConvertDataTableToString(ByVal DT As DataTable) As String
         Dim Allines As String = "<Table Name:>" & DT.TableName & vbCrLf
         Dim t As Short, W As Short
-        Dim Sep As String = ""
+        Dim RowText As String = ""
         Dim FirstLine As String = ""
         Dim ColType As String = ""
         For t = 0 To DT.Columns.Count - 1
@@ -137,19 +137,19 @@ Public Module ModFiles
             ' This parses as (RowState = Deleted) = False, so only rows that are not deleted are
             ' written. Reading a deleted row's items would throw.
             If DT.Rows(t).RowState = DataRowState.Deleted = False Then
-                Sep = ""
+                RowText = ""
                 Allines = Allines & vbCrLf
                 For W = 0 To DT.Columns.Count - 1
                     Dim readystr As String = DT.Rows(t).Item(W).ToString
                     readystr = readystr.Replace(vbCrLf, "$$")
                     ' An empty string is written as "^^"; DBNull stays an empty field.
                     If readystr = "" And TypeOf DT.Rows(t).Item(W) Is String Then readystr = "^^"
-                    Sep = Sep & readystr
+                    RowText = RowText & readystr
                     If W < (DT.Columns.Count - 1) Then
-                        Sep = Sep & vbTab
+                        RowText = RowText & vbTab
                     End If
                 Next
-                Allines = Allines & Sep
+                Allines = Allines & RowText
             End If
         Next
         Return Allines
@@ -174,22 +174,22 @@ Public Module ModFiles
         ReDim DataArr(35, 14)
         On Error GoTo L0
         ErrorCase = False
-        Dim Str As String
+        Dim FileText As String
         Dim J As Short
-        Str = OpenUnicodeTextFile(FileName)
+        FileText = OpenUnicodeTextFile(FileName)
 
-        Dim P() As String
-        P = Split(Str, vbCrLf)
+        Dim Lines() As String
+        Lines = Split(FileText, vbCrLf)
         Dim ArrText() As String
         Dim x As Short, i As Short, q() As String
         i = 0
         x = 0
         j = 0
         For i = 0 To 10
-            If InStr(1, P(i), "אלול") > 0 Then Exit For
+            If InStr(1, Lines(i), "אלול") > 0 Then Exit For
         Next i
         For x = 1 To 30
-            ArrText = Split(P(x + i), vbTab)
+            ArrText = Split(Lines(x + i), vbTab)
             For j = 0 To UBound(ArrText)
                 ' Fields are stored reversed: "a\tb\tc" puts "c" in column 0 and "a" in column 2.
                 DataArr(x, j) = ArrText(UBound(ArrText) - j)
@@ -236,16 +236,15 @@ L0:
     Public Function OpenUnicodeTextFile(ByVal FileName As String) As String
         Dim StreamU As System.IO.FileStream
         Dim ReaderU As System.IO.StreamReader
-        Dim said As String = ""
+        Dim FileText As String = ""
         Do
             Try
                 StreamU = New System.IO.FileStream(FileName, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Read)
                 ReaderU = New System.IO.StreamReader(StreamU)
-                Dim k As String = ReaderU.ReadToEnd()
+                FileText = ReaderU.ReadToEnd()
                 ReaderU.Close()
                 ReaderU = Nothing
                 StreamU = Nothing
-                said = k
             Catch ex As Exception
                 ' Releases the file, so that a retry or a later call can open it.
                 If StreamU IsNot Nothing Then StreamU.Close()
@@ -255,7 +254,7 @@ L0:
             End Try
             Exit Do
         Loop
-        Return said
+        Return FileText
 
 
     End Function

@@ -263,7 +263,7 @@ Module StringsFunctions
       ArcGim = CShort(LetterValue(i1(0)) * 1000)
       ' Gershayim and any other unlisted character add 0, so "ה׳תשפ״ד" parses.
       For K = 0 To i1(1).Length - 1
-        ArcGim = CShort(ArcGim + LetterValue(i1(1).Substring(K, 1)))
+        ArcGim = ArcGim + LetterValue(i1(1).Substring(K, 1))
       Next K
     End If
   End Function
@@ -421,7 +421,7 @@ Module StringsFunctions
           If iL1 = 0 Then Exit Do
           If GimRest >= GN Then
             GimNumStr = GimNumStr & Mid(Letters, iL1, 1)
-            GimRest = CShort(GimRest - GN)
+            GimRest = GimRest - GN
           End If
           iL1 -= 1
         Loop
