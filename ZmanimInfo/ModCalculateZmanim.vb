@@ -158,12 +158,12 @@ Skip:
     ''' per-location number of seconds, which is looked up by the sun's azimuth at that event.
     ''' </summary>
     Public Function Real_Sunrise_or_sunset(ByVal TP As PlaceProperties, ByVal JD As Double, ByVal SunMode As String) As Double
-        Dim FinializeJd As Double, SunRiseJd As Double, Add_Sec As Single, StarData As StarData
+        Dim FinializeJd As Double, SunRiseJd As Double, SetOrRiseAltitude As Single, StarData As StarData
         Dim SunSetJd As Double, FinalResult As Double, SunTransitJd As Double
 
-        Add_Sec = -0.783
+        SetOrRiseAltitude = -0.783
 
-        Call RisingTransitSetting(JD, TP, SunSetJd, SunRiseJd, SunTransitJd, "Sun", Add_Sec)
+        Call RisingTransitSetting(JD, TP, SunSetJd, SunRiseJd, SunTransitJd, "Sun", SetOrRiseAltitude)
         ' DeltaT is in seconds. Dividing by 86400 converts it to days before the solar position is
         ' taken.
         FinializeJd = If(SunMode = Av_Sunset, SunSetJd, SunRiseJd)
@@ -197,24 +197,24 @@ Skip:
     Public Function Real_Sunrise_Diff(ByVal Str As String, ByVal Azimuth As Double) As Double
 
         Static dt As Data.DataTable
-        Dim Second As Double, Resulted_Str As String
+        Dim Second As Double, AzimuthKey As String
         Static LastStr As String
-        Dim NewSb As Double
+        Dim RoundedAzimuth As Double
 
         If Str Is Nothing Then Return 0
-        If Str.ToString = "" Then Return 0
+        If Str = "" Then Return 0
         If Str <> LastStr Then dt = Convert_String_Azimuth_a_Diff_to_Dt(Str)
 
         ' Rounds the azimuth to the nearest half degree to form the column name. For example, 67.3
         ' gives CInt(134.6) = 135, then 67.5, then "67.5". CInt rounds halves to even, so 134.5
         ' becomes 134. The key is the culture's ToString of a Double, so a whole value is "67" and
         ' not "67.0".
-        NewSb = CInt(Azimuth * 2) / 2 : Resulted_Str = NewSb.ToString
+        RoundedAzimuth = CInt(Azimuth * 2) / 2 : AzimuthKey = RoundedAzimuth.ToString
         LastStr = Str
         Try
             ' A missing column or non-numeric text gives 0 seconds. Seconds are turned into a
             ' fraction of a day, so 30 s becomes about 0.000347.
-            Dim T3 As Integer = Val(dt.Rows(0).Item(Resulted_Str))
+            Dim T3 As Integer = Val(dt.Rows(0).Item(AzimuthKey))
             Second = T3
             Return Second / 3600 / 24
         Catch ex As Exception
@@ -229,16 +229,16 @@ Skip:
         ' same rebuild-on-change rule as Real_Sunrise_Diff.
         Static dt As Data.DataTable = Convert_String_Azimuth_a_Diff_to_Dt(Str)
         Static LastString As String
-        Dim sb As Double, ut As String
+        Dim RoundedAzimuth As Double, AzimuthKey As String
 
         If Str Is Nothing Then Return 0
-        If Str.ToString = "" Then Return 0
+        If Str = "" Then Return 0
         If Str <> LastString Then dt = Convert_String_Azimuth_a_Diff_to_Dt(Str)
-        sb = CInt(Azimuth * 2) / 2
-        ut = sb.ToString
+        RoundedAzimuth = CInt(Azimuth * 2) / 2
+        AzimuthKey = RoundedAzimuth.ToString
         LastString = Str
         Try
-            Dim T2 As Double = Val(dt.Rows(0).Item(ut))
+            Dim T2 As Double = Val(dt.Rows(0).Item(AzimuthKey))
             T2 = T2 / 3600
             Return T2 / 24
         Catch ex As Exception
@@ -304,12 +304,12 @@ Skip:
         For I = 0 To dtZmanim.Rows.Count - 1
             With dtZmanim.Rows(I)
                 If .Item("ZmanDisplay") = True Then
-                    Dim AddDay, FirstDayChag As Short, Hag As String, MyTy As Byte
+                    Dim AddDay, FirstDayChag As Short, Hag As String, SpecialDay As Byte
 
                     AddDay = 0 : FirstDayChag = -1
-                    MyTy = .Item("Special_Day")
+                    SpecialDay = .Item("Special_Day")
 
-                    If MyTy <> Zman_None Then
+                    If SpecialDay <> Zman_None Then
 
                         Dim SheetWeekRow As Short = JdToDay(JD, MasterPlace.nTimeZone + MasterPlace.nSummer)
 
@@ -328,17 +328,17 @@ Skip:
                         ' AddDay is a day offset from JD. Weekday codes use their own value minus
                         ' the sheet's weekday. Erev Chag is the day before the first holiday day
                         ' found.
-                        Select Case MyTy
+                        Select Case SpecialDay
                             Case Zman_Sunday
-                                AddDay = MyTy - SheetWeekRow
+                                AddDay = SpecialDay - SheetWeekRow
                             Case Zman_Monday
-                                AddDay = MyTy - SheetWeekRow
+                                AddDay = SpecialDay - SheetWeekRow
                             Case Zman_Tuesday
-                                AddDay = MyTy - SheetWeekRow
+                                AddDay = SpecialDay - SheetWeekRow
                             Case Zman_Wednesday
-                                AddDay = MyTy - SheetWeekRow
+                                AddDay = SpecialDay - SheetWeekRow
                             Case Zman_Thursday
-                                AddDay = MyTy - SheetWeekRow
+                                AddDay = SpecialDay - SheetWeekRow
                             Case Zman_Shabat
                                 AddDay = 7 - SheetWeekRow
                             Case Zman_Erev_Shabat
@@ -351,11 +351,11 @@ Skip:
 
                     End If
 
-                    ' With no holiday found this week, holiday rows get the -1.0E-18 marker
+                    ' With no holiday found this week, holiday rows get the JdNoView marker
                     ' instead of a time. This is the same marker CalculateZmanFun returns when a
                     ' day filter excludes the row.
-                    If (MyTy = Zman_Chag Or MyTy = Zman_Erev_Chag) And FirstDayChag = -1 Then
-                        UTtimeArr(I) = -1.0E-18
+                    If (SpecialDay = Zman_Chag Or SpecialDay = Zman_Erev_Chag) And FirstDayChag = -1 Then
+                        UTtimeArr(I) = JdNoView
                     Else
                         CalculateZman(JD + AddDay, I, dtZmanim, MasterPlace, dtLocations)
                     End If
@@ -407,8 +407,8 @@ Skip:
                 .Item("sHebName") = ""
                 .Item("Details") = ""
                 .Item("Special_Day") = Zman_None
-                .Item("Today_Is") = CByte(6)
-                .Item("Tommorow_Is") = CByte(6)
+                .Item("Today_Is") = SpDay_EveryDay
+                .Item("Tommorow_Is") = SpDay_EveryDay
 
                 Dim Av As BaseTime
                 Av = DefaultBaseTime(Chool)
@@ -730,10 +730,6 @@ Skip:
                 Av1.Type = Av_Sunset
                 Return CalcBaseTime(JD, Av1, TP) + Av.Num / 60 / 24
             Case Av_Dawn_Minutes_as_Degrees, Av_Nightfall_Minutes_as_Degrees
-                Dim Av1 As BaseTime
-                Dim Num As Single
-                Av1 = Av
-                Num = Av.Num
                 SetOrRiseAltitude = Av.SetOrRiseAltitude
                 If Av.ConsiderLocationAlt = True Then
                     NewAltitude = Math.Sign(TP.iHeight) * 0.0353 * (Math.Sqrt(Math.Sign(TP.iHeight) * TP.iHeight))
@@ -742,7 +738,7 @@ Skip:
                 ' The minute count is turned into a solar depression by MinuteToDeg. The
                 ' sunrise/sunset altitude passed in includes the height correction, and the event
                 ' is then found at that depression.
-                Degrees = MinuteToDeg(Num, SetOrRiseAltitude, 32)
+                Degrees = MinuteToDeg(Av.Num, SetOrRiseAltitude, 32)
                 Call RisingTransitSetting(JD, TP, ZmanSunset, ZmanSunrise, ZmanTransit, "Sun", Degrees)
                 If Av.Type = Av_Dawn_Minutes_as_Degrees Then
                     Return ZmanSunrise
@@ -789,16 +785,16 @@ Skip:
 
     Public Function NameToLocationProperties(ByVal PlaceHebrewName As String, ByVal sRegion As String, ByVal NewPlace As Boolean, ByVal dtLocations As Data.DataTable) As PlaceProperties
         Dim dr As Data.DataRow
-        Dim RowIndex As Short, StrHead As String, LocationsRegion As String
+        Dim RowIndex As Short, RowHebName As String, LocationsRegion As String
 
         NameToLocationProperties = PlaceDataByNumber(0)
         If NewPlace = False Then
             For RowIndex = 0 To dtLocations.Rows.Count - 1
                 dr = dtLocations.Rows(RowIndex)
-                StrHead = dr.Item("Hebrew")
+                RowHebName = dr.Item("Hebrew")
                 LocationsRegion = dr.Item("Region")
                 ' Matches the trimmed Hebrew name and the exact region. The first match wins.
-                If Trim(PlaceHebrewName) = Trim(StrHead) And sRegion = LocationsRegion Then
+                If Trim(PlaceHebrewName) = Trim(RowHebName) And sRegion = LocationsRegion Then
                     NameToLocationProperties.EngName = dr.Item("English").ToString
                     NameToLocationProperties.HebName = dr.Item("Hebrew").ToString
                     NameToLocationProperties.iHeight = Val(dr.Item("PlaceHeight"))
@@ -834,8 +830,8 @@ Skip:
     Public Sub AddColumnsToTable(ByRef dtZmanim As Data.DataTable)
         AddColumnToTable(dtZmanim, "sHebName", GetType(String), "")
         AddColumnToTable(dtZmanim, "sRegion", GetType(String), "")
-        AddColumnToTable(dtZmanim, "Today_Is", GetType(Byte), CByte(6))
-        AddColumnToTable(dtZmanim, "Tommorow_Is", GetType(Byte), CByte(6))
+        AddColumnToTable(dtZmanim, "Today_Is", GetType(Byte), SpDay_EveryDay)
+        AddColumnToTable(dtZmanim, "Tommorow_Is", GetType(Byte), SpDay_EveryDay)
         AddColumnToTable(dtZmanim, "Details", GetType(String), "")
         AddColumnToTable(dtZmanim, "Special_Day", GetType(Byte), Zman_None)
     End Sub
@@ -890,7 +886,6 @@ Skip:
     ''' Unlike loading from a file, this keeps UTtime and adds only sHebName and sRegion.
     ''' </summary>
     Public Function Zmanim_Table_From_String(ByVal Str As String) As Data.DataTable
-        Zmanim_Table_From_String = New DataTable
         Zmanim_Table_From_String = ConvertTextToDataTable(Str)
         AddColumnToTable(Zmanim_Table_From_String, "sHebName", GetType(String), "")
         AddColumnToTable(Zmanim_Table_From_String, "sRegion", GetType(String), "")
@@ -937,19 +932,18 @@ Skip:
         Next
         If Found = True Then Dt.Columns.Remove(ColumnName)
     End Sub
-    Public Sub CalculateZman(ByVal JD As Double, ByVal SelectTolNum As Short, ByRef dtZmanim As Data.DataTable,
+    Public Sub CalculateZman(ByVal JD As Double, ByVal RowIndex As Short, ByRef dtZmanim As Data.DataTable,
                              ByVal MasterPlace As PlaceProperties, ByVal dtLocations As Data.DataTable)
         ' UTtimeArr must have at least as many entries as dtZmanim has rows.
-        UTtimeArr(SelectTolNum) = CalculateZmanFun(JD, SelectTolNum, dtZmanim, MasterPlace, dtLocations)
+        UTtimeArr(RowIndex) = CalculateZmanFun(JD, RowIndex, dtZmanim, MasterPlace, dtLocations)
     End Sub
     ''' <summary>
     ''' Result = base time + FixedMinutes/1440 + RelativeHoursAddition·(End − Start)/RelHoursForDay.
     ''' For example, with start 6:00, end 18:00, 12 parts, 3 hours and 10 minutes, the result is 3 h
     ''' 10 min after the base. On error a message is shown and 0 is returned.
     ''' </summary>
-    Public Function CalculateZmanFun(ByVal JD As Double, ByVal SelectTolNum As Short, ByVal dtZmanim As Data.DataTable,
+    Public Function CalculateZmanFun(ByVal JD As Double, ByVal RowIndex As Short, ByVal dtZmanim As Data.DataTable,
                                      ByVal MasterPlace As PlaceProperties, ByVal dtLocations As Data.DataTable) As Double
-        Dim dr As Data.DataRow
         Dim BaseTime As New BaseTime
         Dim Startime As New BaseTime
         Dim FixedMinutes As Single
@@ -957,8 +951,7 @@ Skip:
         Dim SelectLoction As PlaceProperties
 
         On Error GoTo Err
-        dr = dtZmanim.Rows(SelectTolNum)
-        With dtZmanim.Rows(SelectTolNum)
+        With dtZmanim.Rows(RowIndex)
             ' A row flagged SpecialLoaction is computed for its own place, given by sHebName and
             ' sRegion, and not for the master place.
             If .Item("SpecialLoaction") Then
@@ -967,7 +960,7 @@ Skip:
                 SelectLoction = MasterPlace
             End If
             If CheckTodayTomorrow(.Item("Today_Is"), .Item("Tommorow_Is"), JdToDate(JD, SelectLoction.nSummer + SelectLoction.nTimeZone), IsChool(SelectLoction), MasterPlace.nTimeZone + MasterPlace.nSummer) = False Then
-                Return -1.0E-18
+                Return JdNoView
             End If
             BaseTime = Convert_String_To_BaseTime(.Item("BaseTime_Properties").ToString)
             EndTime = Convert_String_To_BaseTime(.Item("EndTime_Properties").ToString)

@@ -122,18 +122,18 @@ Module ModLimudim
     End Structure
 
 
-    Private sub_one_third_Rambam As Short
+    Private Total_Mishnayot As Short
     Private Count_Masechtot As Short
     Private Count_Perakim As Short
     ''' <summary>
     ''' Holds up to 601 chapter lines, so the resource must not have more before &lt;END&gt;.
     ''' </summary>
-    Private sub_NumMishnayot(600) As MishnaData
+    Private Perakim(600) As MishnaData
     Private MishnaSum(80) As Short
 
     Public Function MishnaYomitStrings(ByVal JD As Double, ByVal TimeZone As Single) As MishnaYomitData
         '-----------------------------------------------------------------------------------------------------
-        Dim Num_Days, Index_Masechet_Name As Integer
+        Dim Num_Days, Day_In_Cycle As Integer
         Dim i As Short
         Dim j As Short
         Dim Count_Current_Mishnayot As Short
@@ -148,7 +148,7 @@ Module ModLimudim
 
         ' An empty first name means the table is not loaded yet. Loading runs once and then jumps
         ' back to Calculate.
-        If sub_NumMishnayot(0).Name = "" Then GoTo Input_Data
+        If Perakim(0).Name = "" Then GoTo Input_Data
 
 Calculate:
         ' Converting to a local date and back at hour 0 makes Num_Days count calendar dates rather
@@ -163,13 +163,13 @@ Calculate:
         ' There are two mishnayot a day, so the cycle is half the total count read from the
         ' resource. A remainder of 0, or a negative one for dates before the start, is moved into
         ' 1..cycle length. So the start date itself maps to the last day of the cycle.
-        Index_Masechet_Name = CInt(Num_Days Mod (sub_one_third_Rambam / 2))
-        If Index_Masechet_Name <= 0 Then _
-            Index_Masechet_Name = CInt(Index_Masechet_Name + sub_one_third_Rambam / 2)
+        Day_In_Cycle = CInt(Num_Days Mod (Total_Mishnayot / 2))
+        If Day_In_Cycle <= 0 Then _
+            Day_In_Cycle = CInt(Day_In_Cycle + Total_Mishnayot / 2)
         For j = 0 To CShort(Count_Perakim - 1)
             ' Stops at the first chapter whose running total, including itself, reaches the day's
             ' second mishna.
-            If (Index_Masechet_Name * 2) <= sub_NumMishnayot(j + 1).SumMishnayot Then Exit For
+            If (Day_In_Cycle * 2) <= Perakim(j + 1).SumMishnayot Then Exit For
         Next
 
 
@@ -181,36 +181,35 @@ Calculate:
         ' Day n covers mishnayot 2n-1 and 2n overall. Example: chapter 0 has 3 mishnayot and n = 2
         ' covers mishnayot 3 and 4. The search stops at j = 1, and 4 - 3 - 1 = 0, so the day
         ' starts at the last mishna of chapter 0.
-        Count_Current_Mishnayot = CShort((Index_Masechet_Name * 2) - sub_NumMishnayot(j).SumMishnayot)
+        Count_Current_Mishnayot = CShort((Day_In_Cycle * 2) - Perakim(j).SumMishnayot)
         Count_Current_Mishnayot -= 1S
 
         ' Zero means the day's first mishna is the last one of the previous chapter. j is at least
-        ' 1 here, because for j = 0 the value is 2 * Index_Masechet_Name - 1, which is never 0.
+        ' 1 here, because for j = 0 the value is 2 * Day_In_Cycle - 1, which is never 0.
         If Count_Current_Mishnayot = 0 Then
-            ReturnVal.Name1 = sub_NumMishnayot(j - 1).Name.Trim
-            ReturnVal.Pereq1 = sub_NumMishnayot(j - 1).Pereq.Trim
-            ReturnVal.Mishna1 = StringsFunctions.Gim(CShort(sub_NumMishnayot(j - 1).NumMishnayot)).Replace("׳", "")
+            ReturnVal.Name1 = Perakim(j - 1).Name.Trim
+            ReturnVal.Pereq1 = Perakim(j - 1).Pereq.Trim
+            ReturnVal.Mishna1 = StringsFunctions.Gim(CShort(Perakim(j - 1).NumMishnayot)).Replace("׳", "")
         Else
-            ReturnVal.Name1 = sub_NumMishnayot(j).Name.Trim
-            ReturnVal.Pereq1 = sub_NumMishnayot(j).Pereq.Trim
-            ReturnVal.Mishna1 = StringsFunctions.Gim(CShort(Count_Current_Mishnayot)).Replace("׳", "")
+            ReturnVal.Name1 = Perakim(j).Name.Trim
+            ReturnVal.Pereq1 = Perakim(j).Pereq.Trim
+            ReturnVal.Mishna1 = StringsFunctions.Gim(Count_Current_Mishnayot).Replace("׳", "")
         End If
 
-        ReturnVal.Name2 = sub_NumMishnayot(j).Name.Trim
-        ReturnVal.Pereq2 = sub_NumMishnayot(j).Pereq.Trim
+        ReturnVal.Name2 = Perakim(j).Name.Trim
+        ReturnVal.Pereq2 = Perakim(j).Pereq.Trim
         ReturnVal.Mishna2 = StringsFunctions.Gim(CShort(Count_Current_Mishnayot + 1)).Replace("׳", "")
         Return ReturnVal
 
 Input_Data:
 
-        sub_one_third_Rambam = 0
+        Total_Mishnayot = 0
         Count_Masechtot = 0
         Dim input As String
         input = My.Resources.resFixedTexts.Mishnayot_Num
         ' Each line holds a name, a chapter and a mishna count, separated by tabs. An <END> line
         ' or the end of the text stops the read.
         Temp_Lines = Split(input, vbCrLf)
-        i = 0
         For i = 0 To CShort(Temp_Lines.Length - 1)
             If Temp_Lines(i).Trim = "<END>" Then Exit For
 
@@ -220,19 +219,19 @@ Input_Data:
             ' A blank name continues the previous tractate, so the first line must carry a name,
             ' or i - 1 is -1.
             If Temp_Text_Array(0) = "" Then
-                Temp_Text_Array(0) = sub_NumMishnayot(i - 1).Name
+                Temp_Text_Array(0) = Perakim(i - 1).Name
             Else
                 Count_Masechtot += 1S
                 ' MishnaSum(k) is the number of mishnayot before tractate k, counted from 1; at
                 ' most 80 tractates fit.
-                MishnaSum(Count_Masechtot) = sub_one_third_Rambam
+                MishnaSum(Count_Masechtot) = Total_Mishnayot
             End If
-            sub_NumMishnayot(i).Name = Temp_Text_Array(0)
-            sub_NumMishnayot(i).Pereq = Temp_Text_Array(1)
-            sub_NumMishnayot(i).NumMishnayot = CInt(Val(Temp_Text_Array(2)))
+            Perakim(i).Name = Temp_Text_Array(0)
+            Perakim(i).Pereq = Temp_Text_Array(1)
+            Perakim(i).NumMishnayot = CInt(Val(Temp_Text_Array(2)))
             ' SumMishnayot is the total of all earlier chapters, so chapter 0 has 0.
-            sub_NumMishnayot(i).SumMishnayot = sub_one_third_Rambam
-            sub_one_third_Rambam = CShort(sub_one_third_Rambam + sub_NumMishnayot(i).NumMishnayot)
+            Perakim(i).SumMishnayot = Total_Mishnayot
+            Total_Mishnayot = CShort(Total_Mishnayot + Perakim(i).NumMishnayot)
         Next i
 
         ' If <END> is found, i is its index; otherwise the loop leaves i one past the last line.
@@ -386,41 +385,41 @@ Input_Data:
 
         If Tehilim1B = False Then
             Tehilim1B = True
-            BelowTen(0) = "א-ט"
-            BelowTen(1) = "י-יז"
-            BelowTen(2) = "יח-כב"
-            BelowTen(3) = "כג-כח"
-            BelowTen(4) = "כט-לד"
-            BelowTen(5) = "לה-לח"
-            BelowTen(6) = "לט-מג"
-            BelowTen(7) = "מד-מח"
-            BelowTen(8) = "מט-נד"
-            BelowTen(9) = "נה-נט"
-            BelowTen(10) = "ס-סה"
-            BelowTen(11) = "סו-סח"
-            BelowTen(12) = "סט-עא"
-            BelowTen(13) = "עב-עו"
-            BelowTen(14) = "עז-עח"
-            BelowTen(15) = "עט-פב"
-            BelowTen(16) = "פג-פז"
-            BelowTen(17) = "פח-פט"
-            BelowTen(18) = "צ-צו"
-            BelowTen(19) = "צז-קג"
-            BelowTen(20) = "קד-קה"
-            BelowTen(21) = "קו-קז"
-            BelowTen(22) = "קח-קיב"
-            BelowTen(23) = "קיג-קיח"
-            BelowTen(24) = "קיט, אשרי...מצותך מאוד"
-            BelowTen(25) = "קיט, מה ... לא שכחתי"
-            BelowTen(26) = "קכ-קלד"
-            BelowTen(27) = "קלה-קלט"
-            BelowTen(28) = "קמ-קמד"
-            BelowTen(29) = "קמה-קנ"
+            TehilimRangesHeb(0) = "א-ט"
+            TehilimRangesHeb(1) = "י-יז"
+            TehilimRangesHeb(2) = "יח-כב"
+            TehilimRangesHeb(3) = "כג-כח"
+            TehilimRangesHeb(4) = "כט-לד"
+            TehilimRangesHeb(5) = "לה-לח"
+            TehilimRangesHeb(6) = "לט-מג"
+            TehilimRangesHeb(7) = "מד-מח"
+            TehilimRangesHeb(8) = "מט-נד"
+            TehilimRangesHeb(9) = "נה-נט"
+            TehilimRangesHeb(10) = "ס-סה"
+            TehilimRangesHeb(11) = "סו-סח"
+            TehilimRangesHeb(12) = "סט-עא"
+            TehilimRangesHeb(13) = "עב-עו"
+            TehilimRangesHeb(14) = "עז-עח"
+            TehilimRangesHeb(15) = "עט-פב"
+            TehilimRangesHeb(16) = "פג-פז"
+            TehilimRangesHeb(17) = "פח-פט"
+            TehilimRangesHeb(18) = "צ-צו"
+            TehilimRangesHeb(19) = "צז-קג"
+            TehilimRangesHeb(20) = "קד-קה"
+            TehilimRangesHeb(21) = "קו-קז"
+            TehilimRangesHeb(22) = "קח-קיב"
+            TehilimRangesHeb(23) = "קיג-קיח"
+            TehilimRangesHeb(24) = "קיט, אשרי...מצותך מאוד"
+            TehilimRangesHeb(25) = "קיט, מה ... לא שכחתי"
+            TehilimRangesHeb(26) = "קכ-קלד"
+            TehilimRangesHeb(27) = "קלה-קלט"
+            TehilimRangesHeb(28) = "קמ-קמד"
+            TehilimRangesHeb(29) = "קמה-קנ"
         End If
         ' On day 29 of a 30-day month the reading stops at 144, leaving 145 to 150 for day 30. A
         ' 29-day month finishes the book on day 29. Day must be at least 1; 31 and above give "".
         Select Case myHebDate.Day
-            Case Is < 29 : Return BelowTen(myHebDate.Day - 1)
+            Case Is < 29 : Return TehilimRangesHeb(myHebDate.Day - 1)
             Case 29
                 If HebMonthDaysCount(myHebDate.Year, myHebDate.Month) = 30 Then
                     Return "קמ-קמד"
@@ -433,50 +432,50 @@ Input_Data:
 
     End Function
 
-    Private BelowTen(29) As String
-    Private BelowTen1(29) As String
-    Private beln As Boolean
+    Private TehilimRangesHeb(29) As String
+    Private TehilimRangesEng(29) As String
+    Private TehilimEnglish_Loaded As Boolean
 
     Function TehilimEnglish(ByVal myHebDate As CSS.Hebrew_Date) As String
 
-        If beln = False Then
-            beln = True
-            BelowTen1(0) = "1-9"
-            BelowTen1(1) = "10-17"
-            BelowTen1(2) = "18-22"
-            BelowTen1(3) = "23-28"
-            BelowTen1(4) = "29-34"
-            BelowTen1(5) = "35-38"
-            BelowTen1(6) = "39-43"
-            BelowTen1(7) = "44-48"
-            BelowTen1(8) = "49-54"
-            BelowTen1(9) = "55-59"
-            BelowTen1(10) = "60-65"
-            BelowTen1(11) = "66-68"
-            BelowTen1(12) = "69-71"
-            BelowTen1(13) = "72-76"
-            BelowTen1(14) = "77-78"
-            BelowTen1(15) = "79-82"
-            BelowTen1(16) = "83-87"
-            BelowTen1(17) = "88-89"
-            BelowTen1(18) = "90-96"
-            BelowTen1(19) = "97-103"
-            BelowTen1(20) = "104-105"
-            BelowTen1(21) = "106-107"
-            BelowTen1(22) = "108-112"
-            BelowTen1(23) = "113-118"
-            BelowTen1(24) = "119 (1-96)"
-            BelowTen1(25) = "119 (97-176)"
-            BelowTen1(26) = "120-134"
-            BelowTen1(27) = "135-139"
-            BelowTen1(28) = "140-144"
-            BelowTen1(29) = "145-150"
+        If TehilimEnglish_Loaded = False Then
+            TehilimEnglish_Loaded = True
+            TehilimRangesEng(0) = "1-9"
+            TehilimRangesEng(1) = "10-17"
+            TehilimRangesEng(2) = "18-22"
+            TehilimRangesEng(3) = "23-28"
+            TehilimRangesEng(4) = "29-34"
+            TehilimRangesEng(5) = "35-38"
+            TehilimRangesEng(6) = "39-43"
+            TehilimRangesEng(7) = "44-48"
+            TehilimRangesEng(8) = "49-54"
+            TehilimRangesEng(9) = "55-59"
+            TehilimRangesEng(10) = "60-65"
+            TehilimRangesEng(11) = "66-68"
+            TehilimRangesEng(12) = "69-71"
+            TehilimRangesEng(13) = "72-76"
+            TehilimRangesEng(14) = "77-78"
+            TehilimRangesEng(15) = "79-82"
+            TehilimRangesEng(16) = "83-87"
+            TehilimRangesEng(17) = "88-89"
+            TehilimRangesEng(18) = "90-96"
+            TehilimRangesEng(19) = "97-103"
+            TehilimRangesEng(20) = "104-105"
+            TehilimRangesEng(21) = "106-107"
+            TehilimRangesEng(22) = "108-112"
+            TehilimRangesEng(23) = "113-118"
+            TehilimRangesEng(24) = "119 (1-96)"
+            TehilimRangesEng(25) = "119 (97-176)"
+            TehilimRangesEng(26) = "120-134"
+            TehilimRangesEng(27) = "135-139"
+            TehilimRangesEng(28) = "140-144"
+            TehilimRangesEng(29) = "145-150"
         End If
 
 
         ' Same month-length rule as in Tehilim.
         Select Case myHebDate.Day
-            Case Is < 29 : Return BelowTen1(myHebDate.Day - 1)
+            Case Is < 29 : Return TehilimRangesEng(myHebDate.Day - 1)
             Case 29
                 If HebMonthDaysCount(myHebDate.Year, myHebDate.Month) = 30 Then
                     Return "140-144"
@@ -494,7 +493,7 @@ Input_Data:
 
     Public Function Chumash(ByVal MyDate As Date, ByVal TP As CSS.PlaceProperties, ByVal Lang As Byte) As String
         '----------------------------------------------------------------------------------------------------
-        Dim SemainaChumash, WeekDay As Short
+        Dim WeekDay As Short
         Dim JD As Double
         Dim day As Short
         Dim Mon, year As Short
@@ -502,7 +501,6 @@ Input_Data:
         Dim WeekDayS As String = ""
         Dim HD As CSS.Hebrew_Date
         Dim IsHag As String
-        Dim strchum As String
 
 
         JD = DateToJD(MyDate, TP.nTimeZone + TP.nSummer)
@@ -525,36 +523,34 @@ Input_Data:
         HD.Hours = 0
         HD.Month = Mon
         HD.Year = year
-        Dim fjf As String
+        Dim ParashaName As String
         Dim place As Short
-        fjf = Parasha(HD, IsChool(TP))
+        ParashaName = Parasha(HD, IsChool(TP))
 
-        place = CShort(InStr(fjf, "שבת"))
-        If place > 0 And place > 2 Then fjf = Left(fjf, place - 2)
-        strchum = "חומש, " & fjf & ", " & WeekDayS & " עם פרש^י"
-
-        Return (strchum)
+        place = CShort(InStr(ParashaName, "שבת"))
+        If place > 0 And place > 2 Then ParashaName = Left(ParashaName, place - 2)
+        Return "חומש, " & ParashaName & ", " & WeekDayS & " עם פרש^י"
 
     End Function
 
     Public Function WeeklyDafYomi(ByVal JD As Double, ByVal TP As CSS.PlaceProperties) As String
         '-------------------------------------------------------------------------------------
         Dim BegDaf, EndDaf As CSS.StringAndNumber
-        Dim JD_Beg As Integer
-        Dim day As String
-        JD_Beg = JdToDay(JD, TP.nTimeZone + TP.nSummer)
-        ' JD_Beg holds the weekday from 1 to 7, not a Julian day. JD + 1 - JD_Beg is day 1 of the
-        ' week and JD + 7 - JD_Beg is day 7.
-        BegDaf = DafYomi(JD + 1 - JD_Beg, TP, True)
-        EndDaf = DafYomi(JD + 7 - JD_Beg, TP, True)
+        Dim WeekDayNum As Integer
+        Dim Result As String
+        WeekDayNum = JdToDay(JD, TP.nTimeZone + TP.nSummer)
+        ' WeekDayNum holds the weekday from 1 to 7. JD + 1 - WeekDayNum is day 1 of the week and
+        ' JD + 7 - WeekDayNum is day 7.
+        BegDaf = DafYomi(JD + 1 - WeekDayNum, TP, True)
+        EndDaf = DafYomi(JD + 7 - WeekDayNum, TP, True)
         ' When both ends share a tractate, it is named once.
         If BegDaf.Str = EndDaf.Str Then
-            day = BegDaf.Str & " " & StringsFunctions.Gim(BegDaf.Num) & " - " & StringsFunctions.Gim(EndDaf.Num)
+            Result = BegDaf.Str & " " & StringsFunctions.Gim(BegDaf.Num) & " - " & StringsFunctions.Gim(EndDaf.Num)
         Else
-            day = BegDaf.Str & " " & StringsFunctions.Gim(BegDaf.Num) & " - " & EndDaf.Str & " " & StringsFunctions.Gim(EndDaf.Num)
+            Result = BegDaf.Str & " " & StringsFunctions.Gim(BegDaf.Num) & " - " & EndDaf.Str & " " & StringsFunctions.Gim(EndDaf.Num)
         End If
 
-        Return (day)
+        Return (Result)
     End Function
 
 #Region "Targum Masechet"
@@ -563,7 +559,7 @@ Input_Data:
     Private TargumDataView As DataView
 
     Friend Function TargumMasechet(ByVal Masechet_Name As String) As String
-        Dim namei As Short
+        Dim RowIndex As Short
 
         If TargumDatabase Is Nothing Then
             TargumDatabase = ConvertTextToDataTable(My.Resources.resFixedTexts.Shas_Names)
@@ -573,9 +569,9 @@ Input_Data:
             TargumDataView.Sort = "Object Name"
         End If
 
-        namei = CShort(TargumDataView.Find(Masechet_Name))
-        If namei <> -1 Then
-            Return CStr(TargumDataView(namei).Item("English"))
+        RowIndex = CShort(TargumDataView.Find(Masechet_Name))
+        If RowIndex <> -1 Then
+            Return CStr(TargumDataView(RowIndex).Item("English"))
         Else
             Return Masechet_Name
         End If
@@ -801,9 +797,8 @@ Input_Data:
 
 Calculate:
         Dim JD_1_of_Cycle_2743 As Double
-        Dim CurrentJD As Double
         Dim Delta_Days As Double
-        Dim Sivlonot As Integer
+        Dim SkippedDays As Integer
         Dim Y As Integer
 
         Dim i As Integer
@@ -814,9 +809,8 @@ Calculate:
 
 
         JD_1_of_Cycle_2743 = HebDateToJd(HebrewDate(5740, 5, 15, 0), Tp.nTimeZone + Tp.nSummer)
-        CurrentJD = JD
         ' The +1 makes the start date day 1.
-        Delta_Days = CurrentJD - JD_1_of_Cycle_2743 + 1
+        Delta_Days = JD - JD_1_of_Cycle_2743 + 1
         ReturnDafYomiJe.Bool = False
         ReturnDafYomiJe.Str = ""
         ReturnDafYomiJe.Num = 0
@@ -829,7 +823,7 @@ Calculate:
         ' Two dates a year carry no daf. (Y - 1) * 2 + 1 counts them for earlier years, and the
         ' lines below add those already passed in the current year.
         Y = (year - 5740)
-        Sivlonot = (Y - 1) * 2 + 1
+        SkippedDays = (Y - 1) * 2 + 1
 
         If Not IsLeap(year) Then
             n = 11
@@ -838,31 +832,31 @@ Calculate:
         End If
 
         Dim s As String = YearSimanString(year)
-        Dim ff As String
-        ff = Right(s, 1)
-        Dim n1 As Short
-        Dim az, as1 As Integer
-        If ff = "ז" Then
-            n1 = 10
+        Dim LastSimanLetter As String
+        LastSimanLetter = Right(s, 1)
+        Dim TishaBeAvDay As Short
+        Dim DateCode, TishaBeAvCode As Integer
+        If LastSimanLetter = "ז" Then
+            TishaBeAvDay = 10
         Else
-            n1 = 9
+            TishaBeAvDay = 9
         End If
 
-        ' Dates are coded as month * 100 + day; for example, month 11 day 9 gives 1109. as1 is the
-        ' second date with no daf. It is day 9 of month 11, or of month 12 in a leap year, and day
-        ' 10 instead when the year's siman string ends in ז.
-        as1 = 100 * n + n1
-        az = (100 * mon + hd1)
-        ' Month 1 day 10 and the as1 date return "-" and get no daf.
-        If az = 110 Or az = as1 Then
+        ' Dates are coded as month * 100 + day; for example, month 11 day 9 gives 1109.
+        ' TishaBeAvCode is the second date with no daf. It is day 9 of month 11, or of month 12 in a
+        ' leap year, and day 10 instead when the year's siman string ends in ז.
+        TishaBeAvCode = 100 * n + TishaBeAvDay
+        DateCode = (100 * mon + hd1)
+        ' Month 1 day 10 and the TishaBeAvCode date return "-" and get no daf.
+        If DateCode = 110 Or DateCode = TishaBeAvCode Then
             ReturnDafYomiJe.Str = "-"
             Return ReturnDafYomiJe
         End If
 
         ' Each skipped date already passed shifts the count back one day.
-        If az > 110 And az < as1 Then Sivlonot += 1
-        If az > as1 Then Sivlonot += 2
-        Delta_Days -= Sivlonot
+        If DateCode > 110 And DateCode < TishaBeAvCode Then SkippedDays += 1
+        If DateCode > TishaBeAvCode Then SkippedDays += 2
+        Delta_Days -= SkippedDays
         remainder = CInt(Delta_Days Mod JeruShasSum)
         ' A remainder of 0 becomes the last daf of the cycle.
         If remainder = 0 Then remainder = JeruShasSum
@@ -993,7 +987,7 @@ Input_Data:
 
 #End Region
 
-    Private bee, beee, beet, bee1 As Boolean
+    Private Rambam613_Loaded, Rambam3_Loaded, Tanya_Loaded, Rambam1_Loaded As Boolean
 
     Private array_of_Rambam_3() As String
 
@@ -1001,9 +995,7 @@ Input_Data:
         '---------------------------------------------------------------------------------------
         Dim JD1 As Double
         Dim JD_of_Rambam1 As Double
-        Dim Temp1 As Double
-        Dim namey As Short
-        Dim Rambam3Str As String
+        Dim DayIndex As Short
 
         JD1 = DateToJD(MyDate, TP.nTimeZone + TP.nSummer)
         JD_of_Rambam1 = HebDateToJd(HebrewDate(5766, 11, 13, MyDate.TimeOfDay.TotalHours), TP.nSummer + TP.nTimeZone)
@@ -1012,19 +1004,17 @@ Input_Data:
         ' Day index counted from the day after the base date, over a 339-day cycle, so the
         ' resource needs at least 339 lines. Earlier dates give a negative value, which is wrapped
         ' below.
-        Temp1 = JD1 - JD_of_Rambam1 - 1
-        namey = CShort(CInt(Temp1) Mod 339)
+        DayIndex = CShort(CInt(JD1 - JD_of_Rambam1 - 1) Mod 339)
 
-        If namey < 0 Then namey += 339S
+        If DayIndex < 0 Then DayIndex += 339S
 
 
-        If Not beee Then
-            beee = True
+        If Not Rambam3_Loaded Then
+            Rambam3_Loaded = True
             array_of_Rambam_3 = Split(My.Resources.resFixedTexts.Rambam_3_Pereq, vbCrLf)
         End If
 
-        Rambam3Str = array_of_Rambam_3(namey)
-        Return Rambam3Str
+        Return array_of_Rambam_3(DayIndex)
 
     End Function
 
@@ -1033,25 +1023,22 @@ Input_Data:
     Public Function Rambam613(ByVal MyDate As Date, ByVal TP As CSS.PlaceProperties) As String
         Dim JD1 As Double
         Dim JD_of_Rambam1 As Double
-        Dim namey As Short
-
-        Dim Rambam3Str As String
+        Dim DayIndex As Short
 
 
         JD1 = DateToJD(MyDate, TP.nTimeZone + TP.nSummer)
         JD_of_Rambam1 = HebDateToJd(HebrewDate(5766, 11, 13, MyDate.TimeOfDay.TotalHours), TP.nSummer + TP.nTimeZone)
 
-        namey = CShort(CInt(JD1 - JD_of_Rambam1 - 1) Mod 339)
-        If namey < 0 Then namey += 339S
+        DayIndex = CShort(CInt(JD1 - JD_of_Rambam1 - 1) Mod 339)
+        If DayIndex < 0 Then DayIndex += 339S
 
-        If Not bee Then
-            bee = True
+        If Not Rambam613_Loaded Then
+            Rambam613_Loaded = True
             array_of_Rambam = Split(My.Resources.resFixedTexts.Rambam_613, vbCrLf)
         End If
 
         ' A '^' in the resource stands for a double quote.
-        Rambam3Str = array_of_Rambam(namey).Replace("^", """")
-        Return Rambam3Str
+        Return array_of_Rambam(DayIndex).Replace("^", """")
 
     End Function
 
@@ -1060,37 +1047,36 @@ Input_Data:
     Public Function Rambam1pereq(ByVal MyDate As Date, ByVal TP As CSS.PlaceProperties) As String
 
         Dim JD1, JD_of_Rambam1 As Double
-        Dim Rambam1 As Short
-        Dim namey As Short
-        Dim as1 As Short
-        Dim str As String = ""
-        Dim as2 As Short
-        Dim Rambam3Str As String
+        Dim DayIndex As Short
+        Dim LineIndex As Short
+        Dim TitleStart As Short
+        Dim SectionTitle As String = ""
+        Dim TitleEnd As Short
 
         JD1 = DateToJD(MyDate, TP.nTimeZone + TP.nSummer)
         JD_of_Rambam1 = HebDateToJd(HebrewDate(5766, 11, 13, MyDate.TimeOfDay.TotalHours), TP.nSummer + TP.nTimeZone)
 
 
         ' A 1017-day cycle; the resource needs at least 1017 lines.
-        Rambam1 = CShort(CInt(JD1 - JD_of_Rambam1 - 1) Mod 1017)
+        DayIndex = CShort(CInt(JD1 - JD_of_Rambam1 - 1) Mod 1017)
 
-        If Rambam1 < 0 Then
-            Rambam1 += 1017S
+        If DayIndex < 0 Then
+            DayIndex += 1017S
         End If
-        If Not bee1 Then
-            bee1 = True
+        If Not Rambam1_Loaded Then
+            Rambam1_Loaded = True
             array_of_Rambam1 = Split(My.Resources.resFixedTexts.Rambam_1_Pereq, vbCrLf)
-            For namey = 0 To 1016
+            For LineIndex = 0 To 1016
                 ' A line containing "הל' " starts a new section. Its title runs up to the next
                 ' "..", which that line must contain. Lines without "הל' " get the last title put
                 ' in front.
-                as1 = CShort(InStr(array_of_Rambam1(namey), "הל' "))
-                If as1 > 0 Then
-                    as2 = CShort(InStr(CInt(as1), array_of_Rambam1(namey), ".."))
-                    str = Mid(array_of_Rambam1(namey), as1, CShort(as2 - as1))
+                TitleStart = CShort(InStr(array_of_Rambam1(LineIndex), "הל' "))
+                If TitleStart > 0 Then
+                    TitleEnd = CShort(InStr(CInt(TitleStart), array_of_Rambam1(LineIndex), ".."))
+                    SectionTitle = Mid(array_of_Rambam1(LineIndex), TitleStart, TitleEnd - TitleStart)
                 Else
                     ' Lines that come before any title get only a leading space.
-                    array_of_Rambam1(namey) = str & " " & array_of_Rambam1(namey)
+                    array_of_Rambam1(LineIndex) = SectionTitle & " " & array_of_Rambam1(LineIndex)
 
                 End If
 
@@ -1098,10 +1084,7 @@ Input_Data:
             Next
         End If
 
-        Rambam3Str = array_of_Rambam1(Rambam1)
-
-
-        Return Rambam3Str.ToString
+        Return array_of_Rambam1(DayIndex)
 
 
     End Function
@@ -1117,9 +1100,8 @@ Input_Data:
         Dim stemp() As String
         Dim as1, st1 As Short
 
-        If Not beet Then
-            beet = True
-            Dim s As String
+        If Not Tanya_Loaded Then
+            Tanya_Loaded = True
             Dim Arr1() As String = Split(My.Resources.resFixedTexts.TanyaPshuta, vbCrLf)
             ' TanyaPshuta needs 33 lines of 12 tab-separated columns, one column per month. Arrays
             ' are indexed (month, day), and month index 0 is unused.
@@ -1128,7 +1110,6 @@ Input_Data:
 
                 For st1 = 1 To 12
                     pshuta(st1, as1) = stemp(st1 - 1)
-                    s = pshuta(st1, as1)
                 Next
             Next
             ' TanyaMeuberet needs 32 lines of 13 columns, one per month of a leap year.
