@@ -203,8 +203,8 @@ Public Module ModAstroFunction
 
             ' Height lowers the angle by 0.0353 * Sqrt(|height|) degrees. For Jerusalem's 800 m
             ' that is about 0.998 degrees below BaseAngle. A negative height also lowers it.
-            Dim NewAngle As Single = (0.0353 * System.Math.Sqrt(System.Math.Abs(TP.iHeight)))
-            Return BaseAngle - NewAngle
+            Dim HeightCorrection As Single = 0.0353 * System.Math.Sqrt(System.Math.Abs(TP.iHeight))
+            Return BaseAngle - HeightCorrection
         Else
             Return BaseAngle
         End If
@@ -299,13 +299,11 @@ L10:
         ' negative hour angle (before transit) ends in 0..180 and a positive one in 180..360.
         If HourAngle < 0 And Az > 180 Then Az -= 180
         If HourAngle > 0 And Az < 180 Then Az += 180
-        Dim Result As Double = Az
-        Return Result
+        Return Az
     End Function
 
     Public Function Altitude(HourAngle As Double, Declination As Double, PlaceLatitude As Single) As Double
-        Dim Result As Double = ArcSine(Sine(PlaceLatitude) * Sine(Declination) + Cosine(PlaceLatitude) * Cosine(Declination) * Cosine(HourAngle))
-        Return Result
+        Return ArcSine(Sine(PlaceLatitude) * Sine(Declination) + Cosine(PlaceLatitude) * Cosine(Declination) * Cosine(HourAngle))
     End Function
 
     Public Sub RisingTransitSetting(UT As Double, TP As CSS.PlaceProperties, ByRef UTsetting As Double, ByRef UTrising As Double, ByRef UTtransit As Double, Mode As String, RiseSetAltitude As Single)
@@ -428,8 +426,7 @@ L10:
         ' sky turns one degree every 4 minutes. ArcSine needs |Sine(d)| <= Cosine(Latitude).
         Dim StartAngle As Single = ArcSine(Sine(-d) / Sine(90 - Latitude))
         Angle = Min / 4 + StartAngle
-        Dim Result As Single = -ArcSine(Sine(Angle) * Sine(90 - Latitude))
-        Return Result
+        Return -ArcSine(Sine(Angle) * Sine(90 - Latitude))
     End Function
 
     Public Function Sidereal(UT As Double) As Double
@@ -451,10 +448,8 @@ L10:
     End Function
 
     Public Function Obliquity(ET As Double) As Double
-        Dim Result As Double
         Dim T As Double = (ET - 2451545.0) / 36525
-        Result = 23.439291111111111 - 0.013004166666666666 * T - 0.0000001638888888888889 * T ^ 2 + 0.0000005036111111111111 * T ^ 3
-        Return Result
+        Return 23.439291111111111 - 0.013004166666666666 * T - 0.0000001638888888888889 * T ^ 2 + 0.0000005036111111111111 * T ^ 3
     End Function
 
     Public Function SunLong(ET As Double) As Double
@@ -511,8 +506,7 @@ L10:
         Dim Ob As Double = Obliquity(ET)
         Lon = SunLong(ET)
         Lat = 0
-        Dim Result As Double = Declination(Lon, Lat, Ob)
-        Return Result
+        Return Declination(Lon, Lat, Ob)
     End Function
 
     Public Function SunRightAscension(ET As Double) As Double
@@ -520,8 +514,7 @@ L10:
         Dim Ob As Double = Obliquity(ET)
         Lon = SunLong(ET)
         Lat = 0
-        Dim Result As Double = RightAscension(Lon, Lat, Ob)
-        Return Result
+        Return RightAscension(Lon, Lat, Ob)
     End Function
 
     Public Function RightAscension(Lm As Double, Bm As Double, Ob As Double) As Double
@@ -534,21 +527,18 @@ L10:
     End Function
 
     Public Function Declination(Lm As Double, Bm As Double, Ob As Double) As Double
-        Dim Result As Double = ArcSine(Sine(Bm) * Cosine(Ob) + Cosine(Bm) * Sine(Ob) * Sine(Lm))
-        Return Result
+        Return ArcSine(Sine(Bm) * Cosine(Ob) + Cosine(Bm) * Sine(Ob) * Sine(Lm))
     End Function
 
     Public Function AtmosphericRefraction(StarAltitude As Double) As Single
         ' Refraction in arcminutes, divided by 60 to give degrees. At altitude 0: 10.3 / 5.11 =
         ' 2.016 degrees, tan = 0.0352, 1.02 / 0.0352 = 29 arcminutes, about 0.483 degrees.
-        Dim Result As Single = CSng(1.02 / Tangent(StarAltitude + 10.3 / (StarAltitude + 5.11)) / 60)
-        Return Result
+        Return CSng(1.02 / Tangent(StarAltitude + 10.3 / (StarAltitude + 5.11)) / 60)
     End Function
 
     Public Function EarthRadius(Latitude As Single) As Double
         ' Result in kilometres; 6378.14 km is the equatorial radius.
-        Dim Result As Double = 6378.14 * (0.9983271 + 0.0016764 * Cosine(2 * Latitude) - 0.0000035 * Cosine(4 * Latitude))
-        Return Result
+        Return 6378.14 * (0.9983271 + 0.0016764 * Cosine(2 * Latitude) - 0.0000035 * Cosine(4 * Latitude))
     End Function
 
     Public Sub SunData(ET As Double, TP As CSS.PlaceProperties, ByRef Star As CSS.StarData)

@@ -208,22 +208,22 @@ Module modContent
     ''' </summary>
     Public Function Content_Moladot(ByVal NJD As Double, ByVal TP As CSS.PlaceProperties, ByVal TextLanguage As Byte) As DataTable
 
-        Dim tDay As String = ""
+        Dim sMonth As String = ""
         Dim weekDayName As String
-        Dim iTime, iTime1, iTime2, iTime3 As Int32
+        Dim HelekMol, Minutes, Chalakim, ClockHour As Int32
         Dim HT As Double
         Dim Period As String
         Dim Luah As DataTable
-        Dim Month As Int16
-        Dim xDay As Int16
-        Dim Day As Int32
+        Dim HebDay As Int16
+        Dim HebMonth As Int16
+        Dim HoursMol As Int32
         Dim dDay As Int32
         Dim Year As Int16
         Dim tt As Single
         Dim k As Int32
         Dim t As Int16
 
-        NJDTHD(NJD, TP.nTimeZone, TP.nSummer, Year, xDay, Month, tt)
+        NJDTHD(NJD, TP.nTimeZone, TP.nSummer, Year, HebMonth, HebDay, tt)
         Luah = New DataTable
 
         With Luah
@@ -252,52 +252,51 @@ Module modContent
                 t = 13
             End If
             For k = 1 To t
-                MoladLuah(Year, k, dDay, Day, iTime, HT)
-                ' iTime is split at 18 chalakim to a minute. For example, iTime 100 gives 5
+                MoladLuah(Year, k, dDay, HoursMol, HelekMol, HT)
+                ' HelekMol is split at 18 chalakim to a minute. For example, HelekMol 100 gives 5
                 ' minutes and 10 chalakim.
-                iTime1 = Int(iTime / 18)
-                iTime2 = iTime - (iTime1 * 18)
-                iTime3 = Day
+                Minutes = Int(HelekMol / 18)
+                Chalakim = HelekMol - (Minutes * 18)
 
-                ' Day counts hours from 18:00 of the evening before. Day 3 gives clock hour 21,
-                ' Day 10 gives 4, and Day 6 gives 24 rather than 0.
-                If Day <= 6 Then
-                    iTime3 = Day + 18
+                ' HoursMol counts hours from 18:00 of the evening before. HoursMol 3 gives clock
+                ' hour 21, HoursMol 10 gives 4, and HoursMol 6 gives 24 rather than 0.
+                If HoursMol <= 6 Then
+                    ClockHour = HoursMol + 18
                 Else
-                    iTime3 = Day - 6
+                    ClockHour = HoursMol - 6
                 End If
 
                 If TextLanguage <> 1 Then
-                    ' Day 12 is clock hour 06:00, so from then on the molad is marked as daytime
-                    ' and before it as night.
-                    If Day >= 12 Then
+                    ' HoursMol 12 is clock hour 06:00, so from then on the molad is marked as
+                    ' daytime and before it as night.
+                    If HoursMol >= 12 Then
                         Period = "Day"
                     Else
                         Period = "Night"
                     End If
                     weekDayName = WeekDayNameLang(Int(dDay), TextLanguage)
-                    tDay = HebMonthNameEng(Year, k)
+                    sMonth = HebMonthNameEng(Year, k)
                 Else
-                    If Day >= 12 Then
+                    If HoursMol >= 12 Then
                         Period = "יום"
                     Else
                         Period = "ליל"
                     End If
                     weekDayName = WeekDayNameLang(Int(dDay), 1)
-                    tDay = HebMonthName(Year, k)
+                    sMonth = HebMonthName(Year, k)
                 End If
                 ' Shortens these two month names for display.
-                If tDay = "מרחשוון" Then tDay = "חשוון"
-                If tDay = "מנחם אב" Then tDay = "אב"
+                If sMonth = "מרחשוון" Then sMonth = "חשוון"
+                If sMonth = "מנחם אב" Then sMonth = "אב"
 
 
                 .Rows(k - 1).Item(0) = k
-                .Rows(k - 1).Item(1) = tDay
+                .Rows(k - 1).Item(1) = sMonth
                 .Rows(k - 1).Item(2) = Period
                 .Rows(k - 1).Item(3) = WeekDayNameLang(Int(dDay), TextLanguage)
-                .Rows(k - 1).Item(4) = iTime3
-                .Rows(k - 1).Item(5) = iTime1
-                .Rows(k - 1).Item(6) = iTime2
+                .Rows(k - 1).Item(4) = ClockHour
+                .Rows(k - 1).Item(5) = Minutes
+                .Rows(k - 1).Item(6) = Chalakim
 
             Next k
 
@@ -309,10 +308,10 @@ Module modContent
     ''' Builds a single-column table of properties of the Hebrew year holding NJD.
     ''' </summary>
     Public Function Content_YearData(ByVal NJD As Double, ByVal TP As CSS.PlaceProperties) As DataTable
-        Dim JD, dDay As Double
-        Dim ZmanName, TorahSignal, MazlotSignal, ShmitaSignal As String
-        Dim WeekInYear, Month, Day As Int16
-        Dim kviah As Integer
+        Dim JD, LastDayJD As Double
+        Dim CycleYearText, CycleText, MazlotSignal, ShmitaSignal As String
+        Dim SolarCycleYear, Month, Day As Int16
+        Dim LastWeekDay As Integer
         Dim Kviah_Yomim As Int16
         Dim Year As Int16
         Dim tt As Single
@@ -320,16 +319,16 @@ Module modContent
         Dim a As Integer  'Sabbatical
         Dim HebYear As String
         Dim CycleYear As Int16     'Year After Nineteen
-        Dim c As Integer
+        Dim FirstWeekDay As Integer
 
         NJDTHD(NJD, TP.nTimeZone, TP.nSummer, Year, Month, Day, tt)
-        ' JD is day 1 of month 1. dDay is day 29 of the last month, 13 in a leap year and 12
+        ' JD is day 1 of month 1. LastDayJD is day 29 of the last month, 13 in a leap year and 12
         ' otherwise.
         JD = HebDateToJd(HebrewDate(Year, 1, 1, tt), TP.nTimeZone + TP.nSummer)
         If IsLeap(Year) Then
-            dDay = HebDateToJd(HebrewDate(Year, 13, 29, tt), TP.nTimeZone + TP.nSummer)
+            LastDayJD = HebDateToJd(HebrewDate(Year, 13, 29, tt), TP.nTimeZone + TP.nSummer)
         Else
-            dDay = HebDateToJd(HebrewDate(Year, 12, 29, tt), TP.nTimeZone + TP.nSummer)
+            LastDayJD = HebDateToJd(HebrewDate(Year, 12, 29, tt), TP.nTimeZone + TP.nSummer)
         End If
 
         HebYear = YearSimanString(Year)
@@ -340,12 +339,12 @@ Module modContent
             CycleYear = 19
         End If
 
-        ZmanName = "שנה " & Gim(CShort(Str(CycleYear)))
-        TorahSignal = ZmanName & " במחזור " & Gim(CShort(Str(Int((Year - 1) / 19) + 1)))
+        CycleYearText = "שנה " & Gim(CycleYear)
+        CycleText = CycleYearText & " במחזור " & Gim(CShort(Int((Year - 1) / 19) + 1))
 
         Kviah_Yomim = CShort(NJD - JD + 1)
-        c = JdToDay(JD, TP.nTimeZone + TP.nSummer)
-        kviah = JdToDay(dDay, TP.nTimeZone + TP.nSummer)
+        FirstWeekDay = JdToDay(JD, TP.nTimeZone + TP.nSummer)
+        LastWeekDay = JdToDay(LastDayJD, TP.nTimeZone + TP.nSummer)
         MazlotSignal = " יום"
 
         If Kviah_Yomim < 11 Then MazlotSignal = " ימים"
@@ -358,26 +357,25 @@ Module modContent
             ShmitaSignal = "שנה " & Gim(a) & " לשמיטה"
         End If
         ' This gives a position from 1 to 28. For example, 5784 Mod 28 = 16.
-        WeekInYear = Year Mod 28
-        If WeekInYear = 0 Then WeekInYear = 28
+        SolarCycleYear = Year Mod 28
+        If SolarCycleYear = 0 Then SolarCycleYear = 28
         Dim Shabatot_Year As Int16
         ' The weekday numbers of the first and last day adjust the day span before dividing by 7.
         ' Assigning to Int16 rounds the quotient.
-        Shabatot_Year = (dDay - JD + c - kviah) / 7
+        Shabatot_Year = (LastDayJD - JD + FirstWeekDay - LastWeekDay) / 7
         With DT
             Dim s As Int16
             .TableName = "  "
             .Columns.Add("תכונות השנה")
             For s = 0 To 10 : .Rows.Add() : Next s
-            s = .Columns.Count
             .Rows(0).Item(0) = " שנת " & Gim(Year) & " " & SignYear(Year) & " "
             .Rows(1).Item(0) = " " & Year & " שנים מבריאת העולם "
-            .Rows(2).Item(0) = " " & TorahSignal & " "
+            .Rows(2).Item(0) = " " & CycleText & " "
             .Rows(3).Item(0) = " סימנה - " & HebYear & " "
             ' The count is inclusive, so both the first and the last day are counted.
-            .Rows(4).Item(0) = " מספר ימיה - " & Str(dDay - JD + 1) & " "
+            .Rows(4).Item(0) = " מספר ימיה - " & Str(LastDayJD - JD + 1) & " "
             .Rows(5).Item(0) = " השנה " & ShmitaSignal & " "
-            .Rows(6).Item(0) = " השנה ה-" & Str(WeekInYear) & Replace(" במחזור כ^ח שנים", "^", Chr(34))
+            .Rows(6).Item(0) = " השנה ה-" & Str(SolarCycleYear) & Replace(" במחזור כ^ח שנים", "^", Chr(34))
             .Rows(7).Item(0) = " מספר שבתותיה -" & Str(Shabatot_Year)
             .Rows(8).Item(0) = " שנים מהחורבן הראשון -" & Gim(Year - 3339)
             .Rows(9).Item(0) = " שנים מהחורבן השני -" & Gim(Year - 3829)
@@ -397,14 +395,14 @@ Module modContent
         Dim SunHa As Double
         Dim SunAz, SunAlt As Single
         Dim SunDec As Double
-        Dim sheni As Double
+        Dim Ob As Double
         Dim Year, Month, Day As Integer
         Dim tt As Single
         Dim HebDateStr As String
         Dim ft As Integer
         Dim Shaa As Int16
         Dim EphJd As Double
-        Dim clock As Integer
+        Dim iRow As Integer
 
         ' The summer offset is set first, so the local and Hebrew dates shown below use it.
         If AutoSummer = 2 Then
@@ -419,22 +417,22 @@ Module modContent
             .Columns.Add("Astronomical Details")
             .Columns.Add("Numbers")
             .Columns.Add("נתונים אסטרונומיים")
-            For clock = 0 To 12 : .Rows.Add() : Next clock
+            For iRow = 0 To 12 : .Rows.Add() : Next iRow
             ' DeltaT is in seconds, so dividing by 86400 turns it into a fraction of a day. Only
             ' the sun's longitude uses this ephemeris day; obliquity and sidereal time use JD.
             EphJd = (JD + DeltaT(JD) / 86400)
             SunLongitude = SunLong(EphJd)
             SunLon = SunLongitude
-            sheni = Obliquity(JD)
+            Ob = Obliquity(JD)
             ' The arctangent gives a principal value. The next two lines move the right ascension
             ' into the same quadrant as the longitude. For example, longitude 100 gives about -80,
             ' which plus 180 becomes about 100.
-            SunRa = ArcTangent(Tangent(SunLongitude) * Cosine(sheni))
+            SunRa = ArcTangent(Tangent(SunLongitude) * Cosine(Ob))
             If SunLongitude > 90 And SunLongitude < 270 Then SunRa = SunRa + 180
             If SunLongitude > 270 And SunLongitude < 360 Then SunRa = SunRa + 360
             ' The place's longitude is used with its sign exactly as stored in TP.
             SunHa = Sidereal(JD) - SunRa - TP.nLongitude
-            SunDec = ArcSine(Sine(sheni) * Sine(SunLongitude))
+            SunDec = ArcSine(Sine(Ob) * Sine(SunLongitude))
             SunAz = Azimuth(SunHa, SunDec, TP.nLatitude)
             SunAlt = Altitude(SunHa, SunDec, TP.nLatitude)
             NJDTHD(JD, TP.nTimeZone, TP.nSummer, Year, Month, Day, tt)
@@ -483,9 +481,9 @@ Module modContent
             .Rows(12 + Shaa).Item(0 + ft) = " Sun Altitude"
             .Rows(12 + Shaa).Item(1 + ft) = Format(SunAlt, "###.###") & " "
             .Rows(12 + Shaa).Item(2 + ft) = " רום השמש "
-            For clock = 0 To 12
-                .Rows(clock).Item(0) = Format(clock, "00")
-            Next clock
+            For iRow = 0 To 12
+                .Rows(iRow).Item(0) = Format(iRow, "00")
+            Next iRow
         End With
         Return DT
     End Function

@@ -7,14 +7,14 @@ Public Module modMathematics
   Private Const rad As Double = 360 / PI2
   Private P As String = "٠١٢٣٤٥٦٧٨٩"
 
-  ''' <summary>
-  ''' Int floors, so negative inputs wrap too: -1 gives 23 and 25 gives 1; the result is always in
-  ''' [0, 24).
-  ''' </summary>
   Public Function FnRad(ByVal W As Double) As Double
     FnRad = PI / 180 * W
   End Function
 
+  ''' <summary>
+  ''' Int floors, so negative inputs wrap too: -1 gives 23 and 25 gives 1; the result is always in
+  ''' [0, 24).
+  ''' </summary>
   Public Function FNW24(ByVal W As Double) As Double
     FNW24 = W - Int(W / 24) * 24
   End Function

@@ -115,9 +115,6 @@ Module modToday_Tommorow
 
   Public Function CheckDayType(ByVal SchDayType As Byte, _
                                ByVal MyDayType As Byte) As Boolean
-    Dim StatusOK As Boolean
-
-    StatusOK = False
     ' TzomOrChol also accepts CholHamoed, while a plain SpDay_Chol filter rejects fast days, which
     ' are reported as SpDay_Tzom.
     If SchDayType = MyDayType Then Return True
@@ -132,7 +129,7 @@ Module modToday_Tommorow
         If MyDayType = SpDay_Chol Or MyDayType = SpDay_Tzom Or MyDayType = SpDay_CholHamoed Then Return True
 
     End Select
-    Return StatusOK
+    Return False
 
   End Function
 
