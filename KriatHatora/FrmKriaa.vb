@@ -27,15 +27,15 @@ Public Class FrmKriaa
     Private Sub ZemanimTable()
         Dim Parasha As Boolean = False
 
-        Dim HebLoc, tblTimes As New DataTable
+        Dim dtZmanim, tblTimes As New DataTable
         Dim DruidAshkenaz As Boolean = False
 
         Dim CompName As String = "כותל"
 
-        HebLoc = GateToZmanim.ZmanimTable(CompName)
+        dtZmanim = GateToZmanim.ZmanimTable(CompName)
         Dim TextLanguage As Byte = If(Eng, 0, 1)
         Dim CurDate As Date = GateToZmanim.JulDayToDate(hgd.SelJd, 2) ' Date
-        tblTimes = GateToZmanim.Content_Daily_Times(CurDate, HebLoc, MasterLocation, DruidAshkenaz, Parasha, TextLanguage, "אשכנז")
+        tblTimes = GateToZmanim.Content_Daily_Times(CurDate, dtZmanim, MasterLocation, DruidAshkenaz, Parasha, TextLanguage, "אשכנז")
         ' The abbreviations in row 5, column 2 are expanded one by one. May has no entry because
         ' its short and long forms are the same.
         Dim MonthIndex As Short = 5
