@@ -993,8 +993,9 @@ Public Class HebGreDatePicker
 
     Public Function ArcGim(ByVal GimStr As String) As Short
         ' Expects the thousands letter followed by a geresh, which the year lists leave out and
-        ' which is then put back; shorter text shows a message and returns 0.
-        If GimStr.Length < 2 Then
+        ' which is then put back; shorter text, or a first letter whose thousands a Short can't
+        ' hold (מ and above, as in תשצ with no thousands letter), shows a message and returns 0.
+        If GimStr.Length < 2 OrElse LetterValue(GimStr.Substring(0, 1)) * 1000 > Short.MaxValue Then
             MsgBox("ArcGim לא חושב")
             Exit Function
         End If
